@@ -1,0 +1,37 @@
+using System.Drawing.Drawing2D;
+using System.Windows.Forms;
+using HS.Tools;
+using OBTARIX.CommonDialogs;
+
+namespace PixelAdsBuilder
+{
+/////////////////////////////////////////////////////////////////////////////
+// CDLGSave class
+////
+public class CDLGSave : SaveFileDialogEx
+{
+	/// <summary>
+	/// Unlike the open and import dialogs, no side panel is added; the init handler only relabels
+	/// buttons and captions.
+	/// </summary>
+	public CDLGSave()
+	{
+		this.Title = "Save Project As...";
+		this.EnableSizing = true;
+		this.Filter = "Pixel Ads Project (*.xpix)|*.xpix";
+
+		this.InitFileDialog += new InitFileDialogEventHandler(this.CDLGImportImage_InitFileDialog);
+	}
+
+	private void CDLGImportImage_InitFileDialog(object sender, InitFileDialogEventArgs e)
+	{
+		e.SetControlText(FileDialogControl.OkBtn, "&Save");
+		e.SetControlText(FileDialogControl.CancelBtn, "&Cancel");
+		// Ampersands mark the keyboard access letters for each caption.
+		e.SetControlText(FileDialogControl.FileTypeLbl, "Save &in:");
+		e.SetControlText(FileDialogControl.FilenameLbl, "File &name:");
+		e.SetControlText(FileDialogControl.Filter, "Files of &type:");
+	}
+}
+/////////////////////////////////////////////////////////////////////////////
+}
