@@ -365,6 +365,7 @@ Public MustInherit Class FileDialogEx
             ' one full path.
             If filenames.Length > 1 Then
                 Dim pathname As String = filenames(0)
+                If Not pathname.EndsWith(IO.Path.DirectorySeparatorChar) Then pathname &= IO.Path.DirectorySeparatorChar
                 _filename = pathname & filenames(1)
                 ' The upper bound is Length - 2, so three parts give two slots. Every part
                 ' except the leading folder is copied across.
@@ -411,9 +412,9 @@ Public MustInherit Class FileDialogEx
             Case -602 'CDN_SELCHANGE
                 'Gibt den Selektierten Dateinamen zurück, aber löscht alle bisherigen.
                 Dim folderpath As String = GetSelectedFolderPath()
-                ' The folder must end in a backslash before AddPrefix puts it in front of each
-                ' name.
-                If Not folderpath.EndsWith("\") Then folderpath &= "\"
+                ' The folder must end in the path separator before AddPrefix puts it in front of
+                ' each name.
+                If Not folderpath.EndsWith(IO.Path.DirectorySeparatorChar) Then folderpath &= IO.Path.DirectorySeparatorChar
                 Dim sbfiles As New StringBuilder(MAX_FILES_BUFFER_SIZE)
                 Win32Native.GetDlgItemText(Me.Handle, 1148, sbfiles, MAX_FILES_BUFFER_SIZE)
                 ' With several names the text reads "a.txt" "b.txt". Stripping the outer
@@ -727,3 +728,46 @@ Public Delegate Sub FilesSelectedEventHandler(ByVal sender As Object, ByVal e As
 Public Delegate Sub InitFileDialogEventHandler(ByVal sender As Object, ByVal e As InitFileDialogEventArgs)
 Public Delegate Sub FolderChangedEventHandler(ByVal sender As Object, ByVal e As FolderChangedEventArgs)
 Public Delegate Sub FileDialogSizeChangedEventHandler(ByVal sender As Object, ByVal e As FileDialogSizeEventArgs)
+
+''' <summary>
+''' ByRef lets a handler replace the control, rectangle or text, and the code raising the event
+''' sees the new value.
+''' </summary>
+Public Delegate Sub CommDlgAddControlEventHandler(ByRef ctrl As Control, ByVal location As Point)
+Public Delegate Sub CommDlgControlRectEventHandler(ByVal e As FileDialogControl, ByRef rc As Rectangle)
+Public Delegate Sub CommDlgControlTextEventHandler(ByVal e As FileDialogControl, ByRef text As String)
+Public Delegate Sub CommDlgSpaceEventHandler(ByVal e As DialogSpace, ByVal wh As Integer)
+
+''' <summary>
+''' Each member is a separate bit, so areas can be combined with Or and tested with And; None
+''' (0) selects no area.
+''' </summary>
+Public Enum DialogSpace As Integer
+    None = 0
+    Left = 1
+    Right = 2
+    Top = 4
+    Bottom = 8
+    ContentLeft = 16
+    ContentRight = 32
+End Enum
+
+''' <summary>
+''' These are sequential identifiers, not bits, so they cannot be combined.
+''' </summary>
+Public Enum FileDialogControl As Integer
+    ChkReadOnly = 0
+    CboFilter = 1
+    LblFilter = 2
+    CboDrivesAndFolders = 3
+    LblDrivesAndFolders = 4
+    CboFile = 5
+    LblFile = 6
+    LsvContent = 7
+    BtnOk = 8
+    BtnCancel = 9
+    BtnHelp = 10
+    Toolbar = 11
+    Placebar = 12
+End Enum
+

@@ -223,6 +223,7 @@ Public Class Win32Native
         LongNames = &H200000
         EnableSizing = &H800000
         DontAddToRecent = &H2000000
+        [Default] = EnableHook Or Explorer
     End Enum
 
 #End Region

@@ -2,7 +2,6 @@ using System.Drawing;
 using System.Drawing.Drawing2D;
 using System.Windows.Forms;
 
-using HS.Tools;
 using OBTARIX.CommonDialogs;
 
 namespace PixelAdsBuilder
@@ -41,12 +40,12 @@ public class CDLGImportImage : OpenFileDialogEx
 	private void CDLGImportImage_InitFileDialog(object sender, InitFileDialogEventArgs e)
 	{
 		// Get possition
-		Rectangle rctFTypeBtn = e.GetControlRect(FileDialogControl.FileTypeBtn);
+		Rectangle rctFTypeBtn = e.GetControlRect(FileDialogControl.Toolbar);
 
 		// Init space for controls
 		e.SetDialogSpace(DialogSpace.Right, 180);
 		
-		// The panel is placed just right of the file type button, inside the 180 pixel strip
+		// The panel is placed just right of the top-right toolbar, inside the 180 pixel strip
 		// reserved on the right.
 		_imginfo = new CDLGImageInfo();
 		_imginfo.Visible = true;
@@ -54,11 +53,11 @@ public class CDLGImportImage : OpenFileDialogEx
 		// Setting Checked here raises CheckedChanged, which writes the same value back and saves
 		// the config file.
 		_imginfo.chbDisplay.Checked = _App.UserConfig.Get("IIDLG:display_preview_and_info", true);
-		e.SetControlText(FileDialogControl.OkBtn, _oktext);
-		e.SetControlText(FileDialogControl.CancelBtn, "&Cancel");
-		e.SetControlText(FileDialogControl.FileTypeLbl, "&Look in:");
-		e.SetControlText(FileDialogControl.FilenameLbl, "File &name:");
-		e.SetControlText(FileDialogControl.Filter, "Files of &type:");
+		e.SetControlText(FileDialogControl.BtnOk, _oktext);
+		e.SetControlText(FileDialogControl.BtnCancel, "&Cancel");
+		e.SetControlText(FileDialogControl.LblDrivesAndFolders, "&Look in:");
+		e.SetControlText(FileDialogControl.LblFile, "File &name:");
+		e.SetControlText(FileDialogControl.LblFilter, "Files of &type:");
 	}
 
 	private void CDLGImportImage_FilesSelected(object sender, SelectedFilesEventArgs e)

@@ -2,7 +2,6 @@ using System.Drawing;
 using System.Drawing.Drawing2D;
 using System.Windows.Forms;
 using System.Xml;
-using HS.Tools;
 using OBTARIX.CommonDialogs;
 
 namespace PixelAdsBuilder
@@ -28,7 +27,7 @@ public class CDLGOpen : OpenFileDialogEx
 	private void CDLGImportImage_InitFileDialog(object sender, InitFileDialogEventArgs e)
 	{
 		// Get possition
-		Rectangle rctFTypeBtn = e.GetControlRect(FileDialogControl.FileTypeBtn);
+		Rectangle rctFTypeBtn = e.GetControlRect(FileDialogControl.Toolbar);
 
 		// Init space for controls
 		e.SetDialogSpace(DialogSpace.Right, 180);
@@ -38,11 +37,11 @@ public class CDLGOpen : OpenFileDialogEx
 		e.AddControl(_opninfo, rctFTypeBtn.X + rctFTypeBtn.Width + 8, rctFTypeBtn.Y - 5);
 		// Defaults to showing info when the key is not yet in the user config.
 		_opninfo.chbDisplay.Checked = _App.UserConfig.Get("OPDLG:display_info", true);
-		e.SetControlText(FileDialogControl.OkBtn, "&Open");
-		e.SetControlText(FileDialogControl.CancelBtn, "&Cancel");
-		e.SetControlText(FileDialogControl.FileTypeLbl, "&Look in:");
-		e.SetControlText(FileDialogControl.FilenameLbl, "File &name:");
-		e.SetControlText(FileDialogControl.Filter, "Files of &type:");
+		e.SetControlText(FileDialogControl.BtnOk, "&Open");
+		e.SetControlText(FileDialogControl.BtnCancel, "&Cancel");
+		e.SetControlText(FileDialogControl.LblDrivesAndFolders, "&Look in:");
+		e.SetControlText(FileDialogControl.LblFile, "File &name:");
+		e.SetControlText(FileDialogControl.LblFilter, "Files of &type:");
 	}
 
 	private string GetAttribute(XmlNode node, string attrname)

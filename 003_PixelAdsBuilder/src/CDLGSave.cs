@@ -1,6 +1,5 @@
 using System.Drawing.Drawing2D;
 using System.Windows.Forms;
-using HS.Tools;
 using OBTARIX.CommonDialogs;
 
 namespace PixelAdsBuilder
@@ -25,12 +24,12 @@ public class CDLGSave : SaveFileDialogEx
 
 	private void CDLGImportImage_InitFileDialog(object sender, InitFileDialogEventArgs e)
 	{
-		e.SetControlText(FileDialogControl.OkBtn, "&Save");
-		e.SetControlText(FileDialogControl.CancelBtn, "&Cancel");
+		e.SetControlText(FileDialogControl.BtnOk, "&Save");
+		e.SetControlText(FileDialogControl.BtnCancel, "&Cancel");
 		// Ampersands mark the keyboard access letters for each caption.
-		e.SetControlText(FileDialogControl.FileTypeLbl, "Save &in:");
-		e.SetControlText(FileDialogControl.FilenameLbl, "File &name:");
-		e.SetControlText(FileDialogControl.Filter, "Files of &type:");
+		e.SetControlText(FileDialogControl.LblDrivesAndFolders, "Save &in:");
+		e.SetControlText(FileDialogControl.LblFile, "File &name:");
+		e.SetControlText(FileDialogControl.LblFilter, "Files of &type:");
 	}
 }
 /////////////////////////////////////////////////////////////////////////////

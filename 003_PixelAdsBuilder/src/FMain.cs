@@ -1151,6 +1151,7 @@ namespace PixelAdsBuilder
 			this.pixgrid.RightMouseClick += new System.Windows.Forms.MouseEventHandler(this.pixgrid_RightMouseClick);
 			this.pixgrid.SaveToRecentProjects += new SaveToRecentProjectsEventHandler(this.pixgrid_SaveToRecentProjects);
 			this.pixgrid.SquaresSelected += new SquaresSelectedEventHandler(this.pixgrid_SquaresSelected);
+			this.pixgrid.MouseLeave += new System.EventHandler(this.pixgrid_MouseLeave);
 			// 
 			// panToolbar
 			// 
@@ -1666,6 +1667,7 @@ namespace PixelAdsBuilder
 			this.menuItem13.Index = 8;
 			this.menuItem13.Shortcut = System.Windows.Forms.Shortcut.AltF4;
 			this.menuItem13.Text = "E&xit";
+			this.menuItem13.Click += new System.EventHandler(this.menuItem13_Click);
 			// 
 			// mnuEdit
 			// 
@@ -1910,7 +1912,7 @@ namespace PixelAdsBuilder
 
 		private void FMain_Load(object sender, System.EventArgs e)
 		{
-			ConfigSection sec = Program._App.UserConfig["PABDLG"];
+			ConfigSection sec = _App.UserConfig["PABDLG"];
 			int top = sec.Get("top", INDEFAULT);
 			int left = sec.Get("left", INDEFAULT);
 			// INDEFAULT is a sentinel for a window position that was never saved. In that case the
@@ -2109,7 +2111,7 @@ namespace PixelAdsBuilder
 			int col = 15;
 			int row = 20;
 			
-			ConfigSection sec = Program._App.UserConfig["OPTDLG_SG"];
+			ConfigSection sec = _App.UserConfig["OPTDLG_SG"];
 
 			pixgrid._selcolor = StringToColor(sec.Get("selection_color", "n:Blue"));
 			// Config opacity is a percentage from 0 to 100, scaled to a 0–255 alpha. For example,
@@ -2614,7 +2616,7 @@ namespace PixelAdsBuilder
 			FOptions d = new FOptions();
 			if (d.ShowDialog(this) == DialogResult.OK)
 			{
-				ConfigSection sec = Program._App.UserConfig["OPTDLG_SG"];
+				ConfigSection sec = _App.UserConfig["OPTDLG_SG"];
 
 				pixgrid._selcolor = StringToColor(sec.Get("selection_color", "n:Blue"));
 				pixgrid._selcoloralpha = (int)(sec.Get("selection_color_opacity", 20) * 2.55f);
@@ -2910,7 +2912,7 @@ namespace PixelAdsBuilder
 				e.Cancel = true;
 				return;
 			}
-			ConfigSection sec = Program._App.UserConfig["PABDLG"];
+			ConfigSection sec = _App.UserConfig["PABDLG"];
 			sec.Set("props_expanded", this.expnleft.Expanded);
 			sec.Set("props_backcolor_expanded", this.ueBackColor.Expanded);
 			sec.Set("props_backimage_expanded", this.ueBackImage.Expanded);
@@ -3252,8 +3254,8 @@ namespace PixelAdsBuilder
 			}
 			arpr.Insert(0, filename);
 
-			Program._App.UserConfig.SetArray("MRU", arpr);
-			Program._App.UserConfig.Save();
+			_App.UserConfig.SetArray("MRU", arpr);
+			_App.UserConfig.Save();
 
 			RefreshMRU();
 		}
@@ -3261,7 +3263,7 @@ namespace PixelAdsBuilder
 		private void RefreshMRU()
 		{
 			mnuRecent.MenuItems.Clear();
-			ArrayList arpr = Program._App.UserConfig.GetArray("MRU");
+			ArrayList arpr = _App.UserConfig.GetArray("MRU");
 			int cnt = 0;
 			foreach (string s in arpr)
 			{
@@ -3331,6 +3333,12 @@ namespace PixelAdsBuilder
 					"Pixel Ads Builder",
 					MessageBoxButtons.OK, MessageBoxIcon.Error);
 			}
+		}
+
+		private void menuItem13_Click(object sender, System.EventArgs e)
+		{
+			// Closing runs FMain_Closing, which asks about unsaved changes first.
+			Close();
 		}
 
 		private void mnuAbout_Click(object sender, System.EventArgs e)

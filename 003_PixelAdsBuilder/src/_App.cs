@@ -24,7 +24,7 @@ namespace PixelAdsBuilder
 			_mfrm.Cursor = System.Windows.Forms.Cursors.WaitCursor;
 
 			_username = System.Environment.UserName;
-			_config = new Config(System.Reflection.Assembly.GetEntryAssembly().Location.ToLower().Replace(".exe", ".xcfg"));
+			_config = new Config(System.Reflection.Assembly.GetEntryAssembly().Location.Replace(".exe", ".xcfg"));
 
 			_mfrm.AddOwnedForm(f);
 			_mfrm.Show();
