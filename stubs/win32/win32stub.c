@@ -39,6 +39,7 @@ typedef struct { int x, y; } POINT;
 #define OFN_FILEMUSTEXIST 0x1000
 #define OFN_ENABLEHOOK 0x20
 #define WM_DESTROY 0x2
+#define WM_SIZE 0x5
 #define WM_NOTIFY 0x4E
 #define WM_INITDIALOG 0x110
 #define CDN_INITDONE (-601)
@@ -58,6 +59,7 @@ static WND wnds[MAXWND];
 static int nwnd;
 static void *owner;
 static WND *filebox;   /* the "File name" box, 1148 */
+static HOOKPROC hookproc;  /* while a dialog runs with a hook */
 static char folder[4096];
 
 static WND *find(void *h)
@@ -130,6 +132,8 @@ int MoveWindow(void *h, int x, int y, int w, int hgt, int repaint)
     WND *wn = find(h);
     if (!wn) return 0;
     wn->rc = (RECT){x, y, x + w, y + hgt};
+    /* The dialog's hook child is sized with the dialog and told so. */
+    if (wn == &wnds[0] && hookproc) hookproc(wnds[1].handle, WM_SIZE, 0, (intptr_t)((hgt << 16) | (w & 0xFFFF)));
     return 1;
 }
 
@@ -289,6 +293,7 @@ static int run(OPENFILENAME *ofn, int save)
         folder[0] = 0;
     if (ofn->lpstrFile) snprintf(filebox->text, sizeof filebox->text, "%s", ofn->lpstrFile);
     void *hook = wnds[1].handle;
+    hookproc = hooked ? ofn->lpfnHook : NULL;
     if (hooked) {
         ofn->lpfnHook(hook, WM_INITDIALOG, 0, (intptr_t)ofn);
         notify(ofn, hook, CDN_INITDONE);
@@ -343,6 +348,7 @@ static int run(OPENFILENAME *ofn, int save)
         }
     }
     if (hooked) ofn->lpfnHook(hook, WM_DESTROY, 0, 0);
+    hookproc = NULL;
     return ok;
 }
 
