@@ -2708,7 +2708,7 @@ namespace PixelAdsBuilder
 				// "C:\p\ads.xpix" and "C:\p\ads" as "C:\p\ads.xpix".
 				if (Path.GetExtension(fn).ToLower() != ".xpix")
 				{
-					fn = Path.GetDirectoryName(fn) + "\\" + Path.GetFileNameWithoutExtension(fn) + ".xpix";
+					fn = Path.Combine(Path.GetDirectoryName(fn), Path.GetFileNameWithoutExtension(fn) + ".xpix");
 				}
 				pixgrid.Save(fn);
 			}
@@ -3173,7 +3173,7 @@ namespace PixelAdsBuilder
 		{
 			try
 			{
-				System.Diagnostics.Process.Start(txtSQFileName.Text);
+				_App.Open(txtSQFileName.Text);
 			}
 			catch
 			{
@@ -3185,7 +3185,7 @@ namespace PixelAdsBuilder
 		{
 			try
 			{
-				System.Diagnostics.Process.Start(txtSQUrl.Text);
+				_App.Open(txtSQUrl.Text);
 			}
 			catch
 			{
@@ -3324,8 +3324,8 @@ namespace PixelAdsBuilder
 		{
 			try
 			{
-				System.Diagnostics.Process.Start(
-					Path.GetDirectoryName(Assembly.GetEntryAssembly().Location)+"\\help.chm");
+				_App.Open(
+					Path.GetDirectoryName(Assembly.GetEntryAssembly().Location)+Path.DirectorySeparatorChar+"help.chm");
 			}
 			catch
 			{

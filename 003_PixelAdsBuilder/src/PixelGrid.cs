@@ -2324,7 +2324,7 @@ namespace PixelAdsBuilder
 				}
 
 				string originalname = Path.GetFileNameWithoutExtension(_filename);
-				string pathin = Path.GetDirectoryName(_filename) + "\\_pab_output\\";
+				string pathin = Path.Combine(Path.GetDirectoryName(_filename), "_pab_output") + Path.DirectorySeparatorChar;
 				pathin = pathin.Replace("\\\\", "\\");
 				if (!Directory.Exists(pathin)) 
 					Directory.CreateDirectory(pathin);
@@ -2709,10 +2709,10 @@ namespace PixelAdsBuilder
 			{
 				// The same output folder as ExecuteBuild. It is created if missing so the shell
 				// has something to open.
-				string pathin = Path.GetDirectoryName(_filename) + "\\_pab_output\\";
+				string pathin = Path.Combine(Path.GetDirectoryName(_filename), "_pab_output") + Path.DirectorySeparatorChar;
 				if (!Directory.Exists(pathin)) 
 					Directory.CreateDirectory(pathin);
-				System.Diagnostics.Process.Start(pathin);
+				_App.Open(pathin);
 			} 
 			catch (Exception err) 
 			{

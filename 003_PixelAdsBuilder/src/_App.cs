@@ -60,6 +60,21 @@ namespace PixelAdsBuilder
             System.Windows.Forms.Application.Run(_appcontext);
         }
 
+        /// <summary>
+        /// Opens a file, folder or URL with the desktop's program for it. Mono's shell execute
+        /// does not reach the desktop's opener, so off Windows xdg-open is started directly;
+        /// a missing file throws as Process.Start does.
+        /// </summary>
+        public static void Open(string target)
+        {
+            if (Environment.OSVersion.Platform == PlatformID.Win32NT)
+                System.Diagnostics.Process.Start(target);
+            else if (!target.Contains("://") && !System.IO.File.Exists(target) && !System.IO.Directory.Exists(target))
+                throw new System.IO.FileNotFoundException("Cannot find " + target);
+            else
+                System.Diagnostics.Process.Start("xdg-open", "\"" + target.Replace("\"", "\\\"") + "\"");
+        }
+
         public static Config Config { get { return _config; } }
 
         public static ConfigSection GlobalConfig { get { return _config["__global__"]; } }

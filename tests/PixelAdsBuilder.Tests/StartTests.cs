@@ -7,7 +7,8 @@ namespace PixelAdsBuilder.Tests
 {
 	public class StartTests
 	{
-		// Runs in the program's own domain: once the main window idles, note what it shows and close it.
+		// Runs in the program's own domain: once the main window idles, note what it shows, ask
+		// for help and close it.
 		internal static void WatchMainWindow()
 		{
 			Application.Idle += (s, e) =>
@@ -17,13 +18,14 @@ namespace PixelAdsBuilder.Tests
 					if (!(f is FMain) || !f.Enabled || AppDomain.CurrentDomain.GetData("grid") != null) continue;
 					PixelGrid grid = UI.Field<PixelGrid>(f, "pixgrid");
 					AppDomain.CurrentDomain.SetData("grid", grid.Columns + "x" + grid.Rows + "|" + UI.Field<StatusBarPanel>(f, "stbpanGridInfo").Text + "|" + f.Text);
+					UI.Click(f, "menuItem19_Click");
 					f.Close();
 				}
 			};
 		}
 
 		[Fact]
-		public void ProgramStartsWithSplashThenA15By20Grid()
+		public void ProgramStartsWithA15By20GridAndOpensItsHelp()
 		{
 			string exe = typeof(FMain).Assembly.Location;
 			string cfg = Path.ChangeExtension(exe, ".xcfg");
@@ -32,7 +34,9 @@ namespace PixelAdsBuilder.Tests
 			try
 			{
 				domain.DoCallBack(WatchMainWindow);
-				domain.ExecuteAssembly(exe);
+				string[] opened = UI.Opened(() => domain.ExecuteAssembly(exe));
+				Assert.Equal(new[] { Path.Combine(Path.GetDirectoryName(exe), "help.chm") }, opened);
+				Assert.True(File.Exists(opened[0]));
 				string[] seen = ((string)domain.GetData("grid")).Split('|');
 				Assert.Equal("15x20", seen[0]);
 				Assert.Equal("Square grid: 15 x 20 / spacing: 0 pixels", seen[1]);
