@@ -2310,6 +2310,8 @@ namespace PixelAdsBuilder
 								ccount++;
 								SqRectInfo x = new SqRectInfo();
 								x.Coords = String.Format("{0},{1},{2},{3}", maxx, maxy, maxx + _pixelsinline, maxy + _pixelsinline);
+								x.Href = inf.URL;
+								x.Title = inf.ToolTip;
 								if (ccount >= 25) 
 								{
 									x.Href = "http://demo-version.com";
