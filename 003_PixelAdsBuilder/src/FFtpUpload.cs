@@ -317,12 +317,6 @@ namespace PixelAdsBuilder
 
 		private void btnUpload_Click(object sender, System.EventArgs e)
 		{
-			if (txtHost.Text.Trim().Length == 0)
-			{
-				MessageBox.Show(this, "Enter the host of the FTP site!", "Pixel Ads Builder",
-					MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
-				return;
-			}
 			StoreSite();
 			lstResult.Items.Clear();
 			string dir = txtDirectory.Text.Trim().Trim('/');
