@@ -57,5 +57,19 @@ namespace PixelAdsBuilder
 			this.ResumeLayout(false);
 		}
 		#endregion
+
+		/// <summary>
+		/// _App shows the splash before any message loop runs; under X11 the window is mapped
+		/// and painted only when its events are handled, so they are handled here for a moment.
+		/// </summary>
+		protected override void SetVisibleCore(bool value)
+		{
+			base.SetVisibleCore(value);
+			for (int i = 0; value && i < 10; i++)
+			{
+				Application.DoEvents();
+				System.Threading.Thread.Sleep(10);
+			}
+		}
 	}
 }

@@ -78,6 +78,7 @@ namespace PixelAdsBuilder.Tests
 				string sample = File.ReadAllText(Path.Combine(outdir, "site_sample.html"));
 				Assert.Contains("src=\"site_map.xml\" width=\"150\" height=\"200\"", sample);
 				Assert.DoesNotContain("#", sample.Replace("#f0f0f0", ""));
+				Assert.Equal(new[] { outdir + Path.DirectorySeparatorChar }, UI.Opened(() => UI.Click(f, "mnuExploreOut_Click")));
 			}
 		}
 	
