@@ -57,7 +57,6 @@ typedef struct { void *handle; void *parent; int id; const char *cls; char text[
 
 static WND wnds[MAXWND];
 static int nwnd;
-static void *owner;
 static WND *filebox;   /* the "File name" box, 1148 */
 static HOOKPROC hookproc;  /* while a dialog runs with a hook */
 static char folder[4096];
@@ -89,7 +88,7 @@ static POINT origin(void *h)
     return p;
 }
 
-static void build(int save)
+static void build(int save, void *owner)
 {
     nwnd = 0;
     WND *dlg = add(NULL, owner, 0, "#32770", save ? "Save As" : "Open", 100, 100, 563, 419);
@@ -140,10 +139,9 @@ int MoveWindow(void *h, int x, int y, int w, int hgt, int repaint)
 int EnumChildWindows(void *parent, ENUMPROC proc, int lparam)
 {
     for (int i = 0; i < nwnd; i++) {
-        int child = 0;
+        int child = wnds[i].parent == parent;
         for (WND *p = find(wnds[i].parent); !child && p; p = find(p->parent))
-            child = p->handle == parent;
-        child = child || wnds[i].parent == parent;
+            child = p->parent == parent;
         if (child && wnds[i].handle != parent && !proc(wnds[i].handle, lparam)) break;
     }
     return 1;
@@ -285,8 +283,7 @@ static int run(OPENFILENAME *ofn, int save)
     int hooked = (ofn->flags & OFN_ENABLEHOOK) && ofn->lpfnHook;
     char typed[4096], shown[4096], full[8][4096];
     char *names[8];
-    owner = ofn->hwndOwner;
-    build(save);
+    build(save, ofn->hwndOwner);
     if (ofn->lpstrInitialDir && *ofn->lpstrInitialDir)
         snprintf(folder, sizeof folder, "%s", ofn->lpstrInitialDir);
     else if (!getcwd(folder, sizeof folder))
