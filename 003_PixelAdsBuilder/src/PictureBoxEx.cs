@@ -45,10 +45,10 @@ namespace PixelAdsBuilder
 
         protected override void OnPaint(PaintEventArgs e)
         {
-            // Pixel units make the scale a plain multiplier, so 2.5 draws each image pixel 2.5
-            // screen pixels wide.
+            // Pixel units with a scale transform make the scale a plain multiplier, so 2.5 draws
+            // each image pixel 2.5 screen pixels wide.
             e.Graphics.PageUnit = GraphicsUnit.Pixel;
-            e.Graphics.PageScale = _pgsc;
+            e.Graphics.ScaleTransform(_pgsc, _pgsc);
             base.OnPaint(e);
         }
     }

@@ -7,13 +7,13 @@ namespace PixelAdsBuilder
 ////
 /// <summary>
 /// A NumericUpDown with whole-number Value, Minimum and Maximum, so it can be assigned to and
-/// from a TrackBar's Value.
+/// from a TrackBar's Value. Value takes the typed text first, as it does on Windows.
 /// </summary>
 public class XPNumericUpDown : NumericUpDown
 {
 	public new int Value
 	{
-		get { return (int)base.Value; }
+		get { ValidateEditText(); return (int)base.Value; }
 		set { base.Value = value; }
 	}
 

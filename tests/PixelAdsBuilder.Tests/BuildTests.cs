@@ -143,7 +143,18 @@ namespace PixelAdsBuilder.Tests
 					Button zin = UI.Field<Button>(p, "btnZoomIn"), zout = UI.Field<Button>(p, "btnZoomOut");
 					Assert.Equal(new Size(150, 200), p.pb.Image.Size);
 					Assert.False(zout.Enabled);
-					int clicks = 0;
+					Func<int> pastEdge = () =>
+					{
+						using (Bitmap shown = new Bitmap(p.pb.Width, p.pb.Height))
+						{
+							p.pb.DrawToBitmap(shown, new Rectangle(Point.Empty, shown.Size));
+							return shown.GetPixel(170, 20).ToArgb();
+						}
+					};
+					Assert.Equal(p.pb.BackColor.ToArgb(), pastEdge());
+					UI.Click(p, "btnZoomIn_Click");
+					Assert.Equal(((Bitmap)p.pb.Image).GetPixel(113, 13).ToArgb(), pastEdge());
+					int clicks = 1;
 					for (; zin.Enabled; clicks++) UI.Click(p, "btnZoomIn_Click");
 					Assert.Equal(38, clicks);
 					Assert.True(zout.Enabled);

@@ -1,5 +1,6 @@
 using System;
 using System.Drawing;
+using System.Linq;
 using System.Windows.Forms;
 using Xunit;
 
@@ -174,16 +175,18 @@ namespace PixelAdsBuilder.Tests
 				Assert.True(grid.BITransColorSet);
 				Assert.Equal(Color.FromArgb(127, 0, 128).ToArgb(), grid.BiTransColor.ToArgb());
 
-				UI.Field<XPNumericUpDown>(f, "nudSpacesBetweenSquares").Value = 2;
-				UI.Call(UI.Field<MyColorPicker>(f, "bordercolpick"), "PickColor", Color.Navy);
-				UI.Click(f, "btnCancelApplyGrid_Click");
-				Assert.Equal(0, UI.Field<TrackBar>(f, "trackSpacesBetweenSquares").Value);
-				UI.Field<XPNumericUpDown>(f, "nudSpacesBetweenSquares").Value = 2;
+				// A spacing typed into the box, as a user selects the 0 and types 2.
+				UI.Field<XPNumericUpDown>(f, "nudSpacesBetweenSquares").Controls.OfType<TextBox>().Single().Text = "2";
 				UI.Call(UI.Field<MyColorPicker>(f, "bordercolpick"), "PickColor", Color.Navy);
 				UI.Click(f, "btnApplyGrid_Click");
 				Assert.Equal(2, grid.SpaceBetweenSquares);
 				Assert.Equal(Color.Navy, grid.GridBorderColor);
 				Assert.Equal("Square grid: 15 x 20 / spacing: 2 pixels", Status(f, "stbpanGridInfo"));
+				UI.Field<XPNumericUpDown>(f, "nudSpacesBetweenSquares").Value = 5;
+				UI.Call(UI.Field<MyColorPicker>(f, "bordercolpick"), "PickColor", Color.Red);
+				UI.Click(f, "btnCancelApplyGrid_Click");
+				Assert.Equal(2, UI.Field<TrackBar>(f, "trackSpacesBetweenSquares").Value);
+				Assert.Equal(Color.Navy, grid.GridBorderColor);
 			}
 		}
 
