@@ -14,6 +14,7 @@ Partial Class BlinkingLabel
             If Not (m_Components Is Nothing) Then
                 m_Components.Dispose()
             End If
+            m_Timer.Dispose()
         End If
         MyBase.Dispose(disposing)
     End Sub

@@ -23,8 +23,9 @@ Public Class BlinkingLabel
         InitializeComponent()
         ' Create a timer
         m_Timer = New Timers.Timer(CDbl(m_BlinkInterval))
-        ' Timers.Timer raises Elapsed on a thread-pool thread because no SynchronizingObject
-        ' is set.
+        ' The label is the SynchronizingObject, so Elapsed runs on the thread that owns its
+        ' handle.
+        m_Timer.SynchronizingObject = Me
         AddHandler m_Timer.Elapsed, New System.Timers.ElapsedEventHandler(AddressOf OnTimerElapsed_Handler)
 
     End Sub
@@ -103,8 +104,7 @@ Public Class BlinkingLabel
 
         Set(ByVal Value As Boolean)
 
-            ' Stopping does not reset m_IsVisible, so the label stays in whatever phase the
-            ' last tick left it.
+            ' Stopping shows the label again, whatever phase the last tick left it in.
             If m_Blink <> Value Then
 
                 ' Store state
@@ -116,6 +116,8 @@ Public Class BlinkingLabel
                 Else
                     ' Disable
                     m_Timer.Stop()
+                    m_IsVisible = True
+                    Me.Invalidate()
                 End If
 
             End If
@@ -258,7 +260,7 @@ Public Class BlinkingLabel
         Else
             ' Offset the x-coordinate
             rect.X = rect.X + 7
-            rect.Width = rect.Width - (-7)
+            rect.Width = rect.Width - 7
         End If
     End Sub
 
@@ -269,16 +271,20 @@ Public Class BlinkingLabel
     ''' <param name="rect">The rectangle in which the text are to be drawn.</param>
     Protected Overridable Sub OnDrawText(ByVal gr As Graphics, ByRef rect As Rectangle)
         Dim location As Point
-        ' Example: width 150 and text width 40 give 75 - 20 - 4 = 51.
-        Dim startX As Integer = CInt((rect.Width / 2) - (gr.MeasureString(Me.Text, Me.Font).Width / 2))
+        ' The text is clipped to the remaining width, so a picture can cause the "..." suffix.
+        Dim text As String = ClipText(Me.Text, Me.Font, gr, rect.Width)
+        ' The drawn text is centered in what the picture leaves: x 7, width 143 and text width
+        ' 40 give 7 + 71.5 - 20 - 4 = 54.
+        Dim startX As Integer = rect.X + CInt((rect.Width / 2) - (gr.MeasureString(text, Me.Font).Width / 2))
 
 
         startX = startX - 4
         ' Center the text vertically
         location = New Point(startX, CInt((rect.Height / 2) - (Me.Font.Height / 2)))
 
-        ' The text is clipped to the remaining width, so a picture can cause the "..." suffix.
-        gr.DrawString(ClipText(Me.Text, Me.Font, gr, rect.Width), Me.Font, New SolidBrush(Me.ForeColor), location.X, location.Y)
+        Using br As New SolidBrush(Me.ForeColor)
+            gr.DrawString(text, Me.Font, br, location.X, location.Y)
+        End Using
     End Sub
 
     ''' <summary>
@@ -301,7 +307,9 @@ Public Class BlinkingLabel
         If Not Me.DesignMode Then
             If Not m_IsVisible Then
                 ' Let the parent paint the background
-                pevent.Graphics.FillRectangle(New SolidBrush(Me.Parent.BackColor), Me.ClientRectangle)
+                Using br As New SolidBrush(Me.Parent.BackColor)
+                    pevent.Graphics.FillRectangle(br, Me.ClientRectangle)
+                End Using
             End If
         End If
     End Sub

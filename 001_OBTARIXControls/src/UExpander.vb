@@ -41,6 +41,10 @@ Public Class UExpander
     ''' always sets this before any expand reads it.
     ''' </summary>
     Private _bksize As Integer
+    ''' <summary>
+    ''' True when the last collapse saved a height (Top/Bottom), False when it saved a width.
+    ''' </summary>
+    Private _bkheight As Boolean
     Private _showarrow As Boolean = True
     Private _captionshowborder As Boolean = True
 #End Region
@@ -173,7 +177,7 @@ Public Class UExpander
         End Set
     End Property
 
-    <DefaultValue(GetType(Font), "Tahoma,10pt,style=Bold")> Public Property CaptionFont() As Font
+    <DefaultValue(GetType(Font), "Microsoft Sans Serif, 8.25pt")> Public Property CaptionFont() As Font
         Get
             Return _captionfont
         End Get
@@ -305,6 +309,7 @@ Public Class UExpander
 
             'Dessiner le rectangle sur l'image intermédiaire
             tempG.FillRectangle(leftGlassBrush, rect)
+            leftGlassBrush.Dispose()
 
             'Mesurez la taille de la chaîne de caractères
             Dim sizeF As SizeF = tempG.MeasureString(_captiontext, _captionfont)
@@ -350,13 +355,17 @@ Public Class UExpander
             End If
             OnDrawGroupBox(tempG, New Rectangle(posArrowX + 2, 1, _captionsize - 3, _captionsize - 4), yep)
 
-            tempG.DrawString(_captiontext, _captionfont, New SolidBrush(_captionforecolor), posTextX, posTextY)
+            Using br As New SolidBrush(_captionforecolor)
+                tempG.DrawString(_captiontext, _captionfont, br, posTextX, posTextY)
+            End Using
 
             If _captionshowborder Then
                 ' For side headers orientationMode is 1, which insets the border one pixel
                 ' from each long edge and makes it two pixels thinner.
-                tempG.DrawRectangle(New Pen(_captionbordercolor), New Rectangle(0, orientationMode, bmpWidth - 1, _captionsize - (orientationMode * 2)))
-                tempG.DrawLine(New Pen(_captionbordercolor), 1, _captionsize - 1, bmpWidth, _captionsize - 1)
+                Using p As New Pen(_captionbordercolor)
+                    tempG.DrawRectangle(p, New Rectangle(0, orientationMode, bmpWidth - 1, _captionsize - (orientationMode * 2)))
+                    tempG.DrawLine(p, 1, _captionsize - 1, bmpWidth, _captionsize - 1)
+                End Using
             End If
 
             ' The container brackets the rotation, and EndContainer undoes it so later
@@ -412,16 +421,19 @@ Public Class UExpander
     Protected Overridable Sub OnDrawGroupBox(ByVal gr As Graphics, ByRef rect As System.Drawing.Rectangle, ByVal expand As Boolean)
         rect.X = rect.X + 2
         Dim r As Rectangle = New Rectangle(rect.X, rect.Y + 3, _captionsize - 9, _captionsize - 9)
-        gr.FillRectangle(New SolidBrush(System.Drawing.SystemColors.Window), r)
+        gr.FillRectangle(System.Drawing.SystemBrushes.Window, r)
 
-        gr.DrawRectangle(New Pen(System.Drawing.SystemColors.WindowText, 1.0F), r)
-        If Not expand Then gr.DrawLine(New Pen(System.Drawing.SystemColors.WindowText, 1.0F), r.X + CInt(r.Width / 2), r.Y + 3, r.X + CInt(r.Width / 2), r.Y + r.Height - 3)
-        gr.DrawLine(New Pen(System.Drawing.SystemColors.WindowText, 1.0F), r.X + 3, r.Y + CInt(r.Height / 2), r.X + r.Width - 3, r.Y + CInt(r.Height / 2))
+        Using p As New Pen(System.Drawing.SystemColors.WindowText, 1.0F)
+            gr.DrawRectangle(p, r)
+            If Not expand Then gr.DrawLine(p, r.X + CInt(r.Width / 2), r.Y + 3, r.X + CInt(r.Width / 2), r.Y + r.Height - 3)
+            gr.DrawLine(p, r.X + 3, r.Y + CInt(r.Height / 2), r.X + r.Width - 3, r.Y + CInt(r.Height / 2))
+        End Using
     End Sub
 
 #Region "Mouse Events"
     'Vérifie si la souris passe sur l'entête
     Protected Overloads Overrides Sub OnMouseMove(ByVal e As MouseEventArgs)
+        MyBase.OnMouseMove(e)
         ' The hover test includes the boundary pixel (<=, >=) while the click test in
         ' OnMouseDown excludes it. A hand cursor on that pixel therefore does not guarantee
         ' that a click there toggles the panel.
@@ -464,6 +476,7 @@ Public Class UExpander
 
     'Efface le texte Hot si la souris quitte le contrôle
     Protected Overloads Overrides Sub OnMouseLeave(ByVal e As EventArgs)
+        MyBase.OnMouseLeave(e)
         ' Repaints only if the highlight was on, so leaving from the body costs nothing.
         If _iscaptionhighlighted Then
             _iscaptionhighlighted = False
@@ -472,6 +485,7 @@ Public Class UExpander
     End Sub
 
     Protected Overloads Overrides Sub OnMouseDown(ByVal e As MouseEventArgs)
+        MyBase.OnMouseDown(e)
         Try
             Dim inCaptionHotArea As Boolean = False
 
@@ -523,11 +537,11 @@ Public Class UExpander
     'Change la taille d'un contrôle suivant s'il est ouvert ou fermé
     Private Sub ChangeControlSize()
         ' Collapsing stores the current height (Top/Bottom) or width (Left/Right) in _bksize,
-        ' then shrinks to the header. Expanding writes _bksize back to the dimension of the
-        ' current position, so it only restores correctly if the position has not changed
-        ' since the collapse.
+        ' then shrinks to the header. Expanding writes _bksize back to the dimension it was
+        ' saved from, even if the position has changed since the collapse.
         If _expanded = False Then
 
+            _bkheight = _captionposition = ECaptionPosition.Top Or _captionposition = ECaptionPosition.Bottom
             If _captionposition = ECaptionPosition.Top Or _captionposition = ECaptionPosition.Bottom Then
                 _bksize = Me.Height
                 Me.Height = _captionsize
@@ -541,9 +555,9 @@ Public Class UExpander
             RaiseEvent OnCollapse(Me, New System.EventArgs)
         Else
 
-            If _captionposition = ECaptionPosition.Top Or _captionposition = ECaptionPosition.Bottom Then
+            If _bkheight Then
                 Me.Height = _bksize
-            ElseIf _captionposition = ECaptionPosition.Left Or _captionposition = ECaptionPosition.Right Then
+            Else
                 Me.Width = _bksize
             End If
             RaiseEvent OnExpande(Me, New EventArgs)
@@ -571,6 +585,11 @@ Public Class CExpanderDesigner
     Public Sub New()
         _borderpen = New Drawing.Pen(Drawing.Color.FromKnownColor(Drawing.KnownColor.ControlDarkDark))
         _borderpen.DashStyle = Drawing.Drawing2D.DashStyle.Dash
+    End Sub
+
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing Then _borderpen.Dispose()
+        MyBase.Dispose(disposing)
     End Sub
 
     Public Overrides Sub Initialize(ByVal component As System.ComponentModel.IComponent)

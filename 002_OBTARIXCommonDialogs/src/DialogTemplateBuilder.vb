@@ -43,7 +43,6 @@ Friend Class DialogTemplateBuilder
             Marshal.FreeHGlobal(_handle)
             _handle = IntPtr.Zero
         End If
-        _dlgtemplate = New Win32Native.DLGTEMPLATE
     End Sub
 
 #End Region

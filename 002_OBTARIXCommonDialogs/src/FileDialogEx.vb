@@ -16,6 +16,11 @@ Public MustInherit Class FileDialogEx
     Private Const MAX_FILES_BUFFER_SIZE As Integer = MAX_PATH * 256
     Private Const ASCII_NULL As Byte = 0
     Private Const ASCII_SPACE As Byte = 32
+    ''' <summary>
+    ''' The encoding of the dialog's ANSI strings, as the marshaller writes them: the ANSI code
+    ''' page on Windows, UTF-8 under Mono.
+    ''' </summary>
+    Private Shared ReadOnly AnsiEncoding As Encoding = If(Environment.OSVersion.Platform = PlatformID.Win32NT, Encoding.Default, Encoding.UTF8)
 
     'Lokale Kopien von Variablen und Objekten
     Private _ofn As Win32Native.OPENFILENAME
@@ -42,6 +47,8 @@ Public MustInherit Class FileDialogEx
     Private _hBtnHelp As IntPtr = IntPtr.Zero
     Private _hToolbar As IntPtr = IntPtr.Zero
     Private _hPlacesbar As IntPtr = IntPtr.Zero
+    ' True until SetSpaceTop or SetSpaceLeft has moved a child with ID 1148 in this enumeration.
+    Private _isfirst As Boolean
 
     Public Sub New()
         MyBase.New()
@@ -138,6 +145,7 @@ Public MustInherit Class FileDialogEx
         ' controls.
         If (e And DialogSpace.Top) = DialogSpace.Top Then
             height += wh
+            _isfirst = True
             Win32Native.EnumChildWindows(Me.Handle, New Win32Native.EnumChildWindowsHandle(AddressOf SetSpaceTop), wh)
         End If
         If (e And DialogSpace.Bottom) = DialogSpace.Bottom Then
@@ -147,6 +155,7 @@ Public MustInherit Class FileDialogEx
         ' existing controls.
         If (e And DialogSpace.Left) = DialogSpace.Left Then
             width += wh
+            _isfirst = True
             Win32Native.EnumChildWindows(Me.Handle, New Win32Native.EnumChildWindowsHandle(AddressOf SetSpaceLeft), wh)
         End If
         If (e And DialogSpace.Right) = DialogSpace.Right Then
@@ -176,17 +185,16 @@ Public MustInherit Class FileDialogEx
 
     Private Function SetSpaceTop(ByVal hWnd As IntPtr, ByVal lParam As Integer) As Boolean
         Dim rc As Rectangle = Win32Helper.GetControlRect(Me.Handle, hWnd)
-        ' isfirst is a Static local and is kept for the life of this instance. So the child
-        ' with ID 1148 is shifted only the first time any enumeration reaches it, while every
-        ' other child is shifted on each call.
-        Static isfirst As Boolean = True
+        ' _isfirst is set again before each enumeration. So of the children with ID 1148 only
+        ' the first one each enumeration reaches is shifted, while every other child is shifted
+        ' on each call.
 
         If Win32Native.GetDlgCtrlID(hWnd) <> 1148 Then
             Win32Native.MoveWindow(hWnd, rc.X, rc.Y + lParam, rc.Width, rc.Height, True)
         Else
-            If isfirst Then
+            If _isfirst Then
                 Win32Native.MoveWindow(hWnd, rc.X, rc.Y + lParam, rc.Width, rc.Height, True)
-                isfirst = False
+                _isfirst = False
             End If
         End If
 
@@ -195,16 +203,15 @@ Public MustInherit Class FileDialogEx
 
     Private Function SetSpaceLeft(ByVal hWnd As IntPtr, ByVal lParam As Integer) As Boolean
         Dim rc As Rectangle = Win32Helper.GetControlRect(Me.Handle, hWnd)
-        ' Same rule as SetSpaceTop, applied horizontally: the child with ID 1148 moves right
-        ' only once per instance.
-        Static isfirst As Boolean = True
+        ' Same rule as SetSpaceTop, applied horizontally: of the children with ID 1148 only the
+        ' first one each enumeration reaches moves right.
 
         If Win32Native.GetDlgCtrlID(hWnd) <> 1148 Then
             Win32Native.MoveWindow(hWnd, rc.X + lParam, rc.Y, rc.Width, rc.Height, True)
         Else
-            If isfirst Then
+            If _isfirst Then
                 Win32Native.MoveWindow(hWnd, rc.X + lParam, rc.Y, rc.Width, rc.Height, True)
-                isfirst = False
+                _isfirst = False
             End If
         End If
 
@@ -278,7 +285,7 @@ Public MustInherit Class FileDialogEx
         Win32Native.SendMessage(Me.Handle, 1126, MAX_PATH, memaddress)
         ReDim buffer(MAX_PATH - 1)
         Marshal.Copy(memaddress, buffer, 0, MAX_PATH)
-        Dim folderpath As String = System.Text.Encoding.UTF8.GetString(buffer).TrimEnd(StringHelper.ToChr(ASCII_NULL))
+        Dim folderpath As String = AnsiEncoding.GetString(buffer).TrimEnd(StringHelper.ToChr(ASCII_NULL))
         Marshal.FreeHGlobal(memaddress)
         Return folderpath
     End Function
@@ -328,9 +335,9 @@ Public MustInherit Class FileDialogEx
         _ofn.flags = CInt(_flags)
 
         'Reserve Marshal memory for the filename
-        _ofn.lpstrFile = Marshal.StringToHGlobalAnsi(StringHelper.FillChars(ASCII_NULL, 256))
-        ' nMaxFile matches the 256 NUL characters just allocated for the result buffer.
-        _ofn.nMaxFile = 256
+        _ofn.lpstrFile = Marshal.StringToHGlobalAnsi(StringHelper.FillChars(ASCII_NULL, MAX_FILES_BUFFER_SIZE))
+        ' nMaxFile matches the NUL characters just allocated for the result buffer.
+        _ofn.nMaxFile = MAX_FILES_BUFFER_SIZE
 
         'Mark in the buffer memory the initial filename if he exists
         If _filename IsNot Nothing AndAlso _filename.Length > 0 Then
@@ -351,10 +358,10 @@ Public MustInherit Class FileDialogEx
             Dim buffer(MAX_FILES_BUFFER_SIZE - 1) As Byte
 
             'Copy the unmanaged Memory to the managed Memory
-            Marshal.Copy(_ofn.lpstrFile, buffer, 0, 256)
+            Marshal.Copy(_ofn.lpstrFile, buffer, 0, MAX_FILES_BUFFER_SIZE)
 
             'Get the filenames
-            _filename = System.Text.Encoding.UTF8.GetString(buffer).TrimEnd(StringHelper.ToChr(ASCII_NULL))
+            _filename = AnsiEncoding.GetString(buffer).TrimEnd(StringHelper.ToChr(ASCII_NULL))
 
             'Create an Array from filenames
             Dim filenames() As String = _filename.Split(StringHelper.ToChr(ASCII_NULL))
@@ -505,10 +512,10 @@ Public MustInherit Class FileDialogEx
             End If
 
             'Allocate Pointer with byte count of Defaultextension plus two bytes for double Nullterminating
-            _ofn.lpstrDefExt = Marshal.AllocHGlobal(System.Text.Encoding.UTF8.GetByteCount(_defaultextension) + 2)
+            _ofn.lpstrDefExt = Marshal.AllocHGlobal(AnsiEncoding.GetByteCount(_defaultextension) + 2)
 
             'Create a ByteArray
-            Dim bteDefaultExt() As Byte = System.Text.Encoding.UTF8.GetBytes(_defaultextension & "||")
+            Dim bteDefaultExt() As Byte = AnsiEncoding.GetBytes(_defaultextension & "||")
 
             'Replace ASCII_PIPE with ASCII_NULL
             ReplaceByte(bteDefaultExt, StringHelper.ToAsc("|"c), ASCII_NULL)
@@ -555,7 +562,7 @@ Public MustInherit Class FileDialogEx
 
     ''' <summary>
     ''' Every pipe in the value becomes a NUL separator and two NULs are appended. So
-    ''' "Text|*.txt" is stored as Text NUL *.txt NUL NUL in 12 bytes: its 10 UTF-8 bytes plus
+    ''' "Text|*.txt" is stored as Text NUL *.txt NUL NUL in 12 bytes: its 10 bytes plus
     ''' one for each added pipe. Value must not be Nothing, since the byte count call rejects a
     ''' null string.
     ''' </summary>
@@ -575,10 +582,10 @@ Public MustInherit Class FileDialogEx
             End If
 
             'Allocate Pointer with byte count of _filter plus two bytes for double Nullterminating
-            _ofn.lpstrFilter = Marshal.AllocHGlobal(System.Text.Encoding.UTF8.GetByteCount(_filter) + 2)
+            _ofn.lpstrFilter = Marshal.AllocHGlobal(AnsiEncoding.GetByteCount(_filter) + 2)
 
             'Create a ByteArray
-            Dim bteFilter() As Byte = System.Text.Encoding.UTF8.GetBytes(_filter & "||")
+            Dim bteFilter() As Byte = AnsiEncoding.GetBytes(_filter & "||")
 
             'Replace ASCII_PIPE with ASCII_NULL
             ReplaceByte(bteFilter, StringHelper.ToAsc("|"c), ASCII_NULL)
@@ -615,10 +622,10 @@ Public MustInherit Class FileDialogEx
             End If
 
             'Allocate Pointer with byte count of _initialdirectory plus two bytes for double Nullterminating
-            _ofn.lpstrInitialDir = Marshal.AllocHGlobal(System.Text.Encoding.UTF8.GetByteCount(_initialdirectory) + 2)
+            _ofn.lpstrInitialDir = Marshal.AllocHGlobal(AnsiEncoding.GetByteCount(_initialdirectory) + 2)
 
             'Create a ByteArray
-            Dim bteInitialDir() As Byte = System.Text.Encoding.UTF8.GetBytes(_initialdirectory & "||")
+            Dim bteInitialDir() As Byte = AnsiEncoding.GetBytes(_initialdirectory & "||")
 
             'Replace ASCII_PIPE with ASCII_NULL
             ReplaceByte(bteInitialDir, StringHelper.ToAsc("|"c), ASCII_NULL)

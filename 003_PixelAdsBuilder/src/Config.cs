@@ -33,6 +33,8 @@ public class Config
 			}
 			catch
 			{
+				// A load that fails midway leaves what it read, such as the declaration.
+				_xmldoc.RemoveAll();
 				createnew = true;
 			}
 		}

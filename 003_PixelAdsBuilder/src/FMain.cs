@@ -960,13 +960,13 @@ namespace PixelAdsBuilder
 			this.nudBIOpacity.AutoSize = false;
 			this.nudBIOpacity.Location = new System.Drawing.Point(167, 134);
 			this.nudBIOpacity.Maximum = 100;
-			this.nudBIOpacity.Minimum = 0;
+			this.nudBIOpacity.Minimum = 1;
 			this.nudBIOpacity.Name = "nudBIOpacity";
 			this.nudBIOpacity.Size = new System.Drawing.Size(44, 20);
 			this.nudBIOpacity.TabIndex = 42;
 			this.nudBIOpacity.TabStop = false;
-			this.nudBIOpacity.Text = "0";
-			this.nudBIOpacity.Value = 0;
+			this.nudBIOpacity.Text = "1";
+			this.nudBIOpacity.Value = 1;
 			this.nudBIOpacity.Validated += new System.EventHandler(this.nudBIOpacity_TextChanged);
 			this.nudBIOpacity.TextChanged += new System.EventHandler(this.nudBIOpacity_TextChanged);
 			// 
@@ -1838,7 +1838,7 @@ namespace PixelAdsBuilder
 			// mnuOptions
 			// 
 			this.mnuOptions.Index = 0;
-			this.mnuOptions.Shortcut = System.Windows.Forms.Shortcut.CtrlO;
+			this.mnuOptions.Shortcut = System.Windows.Forms.Shortcut.CtrlShiftO;
 			this.mnuOptions.Text = "&Options";
 			this.mnuOptions.Click += new System.EventHandler(this.mnuOptions_Click);
 			// 
@@ -2249,8 +2249,7 @@ namespace PixelAdsBuilder
 		private void nudBIOpacity_TextChanged(object sender, System.EventArgs e)
 		{
 			if (_buttonpressed) return;
-			// The track bar minimum is 1 while the numeric box allows 0, so a value of 0 typed
-			// here cannot be carried over to the track bar as-is.
+			// Both run from 1 to 100, so a 0 typed here reads as the minimum, 1.
 			tbBIOpacity.Value = nudBIOpacity.Value;
 			btnApplyBackImage.Enabled = true;
 			btnCancelApplyBackImage.Enabled = true;
@@ -2367,8 +2366,9 @@ namespace PixelAdsBuilder
 
 		private void cboZoom_SelectedIndexChanged(object sender, System.EventArgs e)
 		{
-			// Zoom level equals combo index + 1, so index 0 is zoom 1.
-			pixgrid.SetZoom(cboZoom.SelectedIndex + 1);
+			// Indexes 0 to 9 are zoom 1 to 10; from 1200% on the steps are 2, so index 10 is zoom 12.
+			int index = cboZoom.SelectedIndex;
+			pixgrid.SetZoom(index < 10 ? index + 1 : index * 2 - 8);
 		}
 
 		private void btnApplySquareInfo_Click(object sender, System.EventArgs e)
@@ -2645,16 +2645,15 @@ namespace PixelAdsBuilder
 			FNew d = new FNew();
 			if (d.ShowDialog(this) == DialogResult.OK)
 			{
-				// Cancelling the dialog keeps the old grid, but the state refresh below still runs
-				// and clears the dirty flag. CanClose has already settled any unsaved changes by
-				// then.
+				// Cancelling the dialog keeps the old grid and its dirty flag; the state refresh
+				// below still runs.
 				pixgrid.CreateNew((int)d.nudCols.Value, (int)d.nudRows.Value);
+				pixgrid.IsDirty = false;
 			}
 			d.Dispose();
 			d = null;
 			SetPropsFromPixGrid();
 			pixgrid_SquaresSelected(0);
-			pixgrid.IsDirty = false;
 			_selectedcount = 0;
 			CancelAllProps();
 			RefreshGridInfo();
@@ -2673,12 +2672,12 @@ namespace PixelAdsBuilder
 				pixgrid.Open(dp.FileName);
 				ClearSquareInfo();
 				EnableSquareInfo(false);
+				pixgrid.IsDirty = false;
 			}
 			dp.Dispose();
 			dp = null;
 			SetPropsFromPixGrid();
 			pixgrid_SquaresSelected(0);
-			pixgrid.IsDirty = false;
 			_selectedcount = 0;
 			CancelAllProps();
 			RefreshGridInfo();
@@ -2848,8 +2847,8 @@ namespace PixelAdsBuilder
 			}
 			mnuWireMode.Checked = tbbWire.Pushed;
 			
-			tbbUndo.Enabled = !pixgrid.CanUndo();
-			tbbRedo.Enabled = !pixgrid.CanRedo();
+			tbbUndo.Enabled = pixgrid.CanUndo();
+			tbbRedo.Enabled = pixgrid.CanRedo();
 			mnuUndo.Enabled = tbbUndo.Enabled;
 			mnuRedo.Enabled = tbbRedo.Enabled;
 			
@@ -2872,8 +2871,8 @@ namespace PixelAdsBuilder
 			mnuExploreOut.Enabled = tbbOutputFolder.Enabled;
 
 			// The combo is kept in step with the grid's zoom, which undo or redo may have changed.
-			// The index is zoom minus 1.
-			this.cboZoom.SelectedIndex = pixgrid._zoom-1;
+			// The index is zoom minus 1 up to 1000%, then one for each 200%.
+			this.cboZoom.SelectedIndex = pixgrid._zoom <= 10 ? pixgrid._zoom-1 : (pixgrid._zoom+8)/2;
 			
 			// Apply must stay off while the square panel is disabled, because _lastinfo and
 			// _lastimage may not refer to the selection.

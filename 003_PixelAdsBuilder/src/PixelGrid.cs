@@ -257,6 +257,7 @@ namespace PixelAdsBuilder
 				_horverpixels = _pixelsinline * _zoom;
 			}
 
+			if (_rulerfont != null) _rulerfont.Dispose();
 			if (_zoom > 1)
 				_rulerfont = new System.Drawing.Font("Arial", 7);
 			else
@@ -1295,20 +1296,22 @@ namespace PixelAdsBuilder
 
 		public bool Save(string filename)
 		{
+			FileStream fs = null;
 			try 
 			{
 				// A doubled backslash is folded to one, so paths built by joining pieces still
-				// open.
-				filename = filename.Replace("\\\\", "\\");
+				// open; a leading one (a network share) stays.
+				filename = filename.Substring(0, 1) + filename.Substring(1).Replace("\\\\", "\\");
 				_filename = filename;
 				//correct nr free squares
 				SelectedCount();
 				
 				ArrayList usedids = new ArrayList();
+				ArrayList imageids = new ArrayList();
 
 				// FileMode.Create truncates an existing file. On any error the catch deletes the
 				// partly written file rather than leaving a broken project on disk.
-				FileStream fs = new FileStream(filename, FileMode.Create, FileAccess.Write, FileShare.ReadWrite);
+				fs = new FileStream(filename, FileMode.Create, FileAccess.Write, FileShare.ReadWrite);
 				XmlTextWriter tw = new XmlTextWriter(fs, Encoding.UTF8);
 				tw.Formatting = Formatting.Indented;
 				tw.WriteStartDocument(true);
@@ -1352,12 +1355,13 @@ namespace PixelAdsBuilder
 						// fresh AdvSquare instances from CreateNew when the file is opened.
 						if (cell.HaveImage) 
 						{
-							// Each image id goes into the groups section once, however many
-							// squares share it. For example, a 3x2 imported picture gives six
-							// square elements and one group element.
-							if (!usedids.Contains(cell.ImageID)) 
+							// Each group id goes into the groups section once, with its image,
+							// however many squares share it. For example, a 3x2 imported picture
+							// gives six square elements and one group element.
+							if (!usedids.Contains(cell.GroupID)) 
 							{
-								usedids.Add(cell.ImageID);
+								usedids.Add(cell.GroupID);
+								imageids.Add(cell.ImageID);
 							}
 							
 							tw.WriteStartElement("square");
@@ -1378,7 +1382,7 @@ namespace PixelAdsBuilder
 				for (int i = 0; i < usedids.Count; i++) 
 				{
 					int usedid = (int)usedids[i];
-					AdvImage inf = _images[usedid];
+					AdvImage inf = _images[(int)imageids[i]];
 					AdvInfo info = _info[usedid];
 					tw.WriteStartElement("group");
 					tw.WriteAttributeString("id", usedid.ToString());
@@ -1408,6 +1412,7 @@ namespace PixelAdsBuilder
 			{
 				try 
 				{
+					if (fs != null) fs.Close();
 					if(File.Exists(_filename)) File.Delete(_filename);
 				} 
 				catch 
@@ -1797,11 +1802,11 @@ namespace PixelAdsBuilder
 		}
 		public bool CanUndo()
 		{
-			return _undo.IsBackupEmpty();
+			return !_undo.IsBackupEmpty();
 		}
 		public bool CanRedo()
 		{
-			return _redo.IsBackupEmpty();
+			return !_redo.IsBackupEmpty();
 		}
 		public string GetNextUndoReason()
 		{
@@ -2646,6 +2651,7 @@ namespace PixelAdsBuilder
 					{
 						dc.DrawImage(bi, new Rectangle(0, 0, bmpx, bmpy), 0, 0, bi.Width, bi.Height, GraphicsUnit.Pixel, att);
 					}
+					bi.Dispose();
 				}
 			}
 			catch 

@@ -6,17 +6,57 @@ Imports OBTARIX.Controls
 Public Class ControlsTests
 
     ''' <summary>
-    ''' Reaches BlinkingLabel's protected drawing steps as its OnPaint runs them.
+    ''' Reaches BlinkingLabel's protected drawing steps as its OnPaint runs them, its blink phase,
+    ''' and the threads it is invalidated on.
     ''' </summary>
     Private Class OpenLabel
         Inherits BlinkingLabel
+
+        Public ReadOnly Threads As New List(Of Integer)
 
         Public Function DrawnText(ByVal gr As Graphics, ByVal width As Integer) As String
             Dim rect As New Rectangle(0, 0, width, Me.Height)
             OnDrawPicture(gr, rect)
             Return ClipText(Me.Text, Me.Font, gr, rect.Width)
         End Function
+
+        Public Sub Draw(ByVal gr As Graphics)
+            Dim rect As Rectangle = Me.ClientRectangle
+            OnDrawPicture(gr, rect)
+            OnDrawText(gr, rect)
+        End Sub
+
+        Public ReadOnly Property Shown() As Boolean
+            Get
+                Return CBool(GetType(BlinkingLabel).GetField("m_IsVisible", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(Me))
+            End Get
+        End Property
+
+        Protected Overrides Sub OnInvalidated(ByVal e As InvalidateEventArgs)
+            SyncLock Threads
+                Threads.Add(Threading.Thread.CurrentThread.ManagedThreadId)
+            End SyncLock
+            MyBase.OnInvalidated(e)
+        End Sub
     End Class
+
+    ''' <summary>
+    ''' How often the label's blink phase flips in ms milliseconds, with window messages pumped.
+    ''' </summary>
+    Private Shared Function Flips(ByVal lbl As OpenLabel, ByVal ms As Integer) As Integer
+        Dim count As Integer = 0
+        Dim last As Boolean = lbl.Shown
+        Dim until As Date = Now.AddMilliseconds(ms)
+        While Now < until
+            Application.DoEvents()
+            Threading.Thread.Sleep(5)
+            If lbl.Shown <> last Then
+                last = Not last
+                count += 1
+            End If
+        End While
+        Return count
+    End Function
 
     ''' <summary>
     ''' Clicks the expander as the mouse would.
@@ -44,31 +84,53 @@ Public Class ControlsTests
             Assert.StartsWith(clipped.Substring(0, clipped.Length - 3), lbl.Text)
             Assert.True(gr.MeasureString(clipped, lbl.Font).Width <= width - 38)
         End Using
+
+        ' The text, whole or clipped, starts right of the picture: no text pixel on it.
+        For Each text As String In {"Disk nearly full", "A warning that is far too long for the label"}
+            Using lbl As New OpenLabel(), bmp As New Bitmap(150, 24), gr As Graphics = Graphics.FromImage(bmp), red As New Bitmap(32, 16)
+                Using g As Graphics = Graphics.FromImage(red)
+                    g.Clear(Color.Red)
+                End Using
+                lbl.Picture = red
+                lbl.Text = text
+                gr.Clear(Color.White)
+                lbl.Draw(gr)
+                For x As Integer = 7 To 38
+                    For y As Integer = 4 To 19
+                        Assert.Equal(Color.Red.ToArgb(), bmp.GetPixel(x, y).ToArgb())
+                    Next
+                Next
+            End Using
+        Next
     End Sub
 
     <Fact>
-    Public Sub BlinkingLabelBlinksOnItsIntervalUntilStopped()
-        Using lbl As New BlinkingLabel()
-            Dim visible As FieldInfo = GetType(BlinkingLabel).GetField("m_IsVisible", BindingFlags.Instance Or BindingFlags.NonPublic)
-            Dim flips As Integer = 0
-            Dim last As Boolean = CBool(visible.GetValue(lbl))
+    Public Sub BlinkingLabelBlinksOnItsWindowsThreadUntilStoppedOrDisposed()
+        Using f As New Form(), lbl As New OpenLabel()
+            f.Controls.Add(lbl)
+            f.Show()
             lbl.Interval = 40
             lbl.Blink = True
-            Dim until As Date = Now.AddMilliseconds(600)
-            While Now < until
-                Threading.Thread.Sleep(5)
-                If CBool(visible.GetValue(lbl)) <> last Then
-                    last = Not last
-                    flips += 1
-                End If
+            Assert.InRange(Flips(lbl, 600), 4, 20)
+            Assert.NotEmpty(lbl.Threads)
+            Assert.All(lbl.Threads, Sub(id) Assert.Equal(Threading.Thread.CurrentThread.ManagedThreadId, id))
+
+            ' Stopped in its hidden phase, the label shows again and stays.
+            While lbl.Shown
+                Application.DoEvents()
             End While
             lbl.Blink = False
-            Assert.InRange(flips, 4, 20)
-            Threading.Thread.Sleep(120)
-            Dim stopped As Boolean = CBool(visible.GetValue(lbl))
-            Threading.Thread.Sleep(200)
-            Assert.Equal(stopped, CBool(visible.GetValue(lbl)))
+            Assert.True(lbl.Shown)
+            Assert.Equal(0, Flips(lbl, 200))
         End Using
+
+        Dim loose As New OpenLabel()
+        loose.Interval = 20
+        loose.Blink = True
+        Assert.NotEqual(0, Flips(loose, 200))
+        loose.Dispose()
+        Threading.Thread.Sleep(50)
+        Assert.Equal(0, Flips(loose, 200))
     End Sub
 
     <Theory>

@@ -82,6 +82,32 @@ Public Class DialogsTests
             Assert.Equal(DialogResult.OK, dlg.ShowDialog())
             Assert.Equal({Path.Combine(_dir, "a.txt"), Path.Combine(_dir, "b.txt")}, dlg.FileNames)
             Assert.Equal(Path.Combine(_dir, "a.txt"), dlg.FileName)
+
+            ' Names that together pass 256 characters.
+            Dim names() As String = {New String("x"c, 100) & ".txt", New String("y"c, 100) & ".txt", New String("z"c, 100) & ".txt"}
+            Answers(String.Join(" ", names.Select(Function(n) """" & n & """")))
+            Assert.Equal(DialogResult.OK, dlg.ShowDialog())
+            Assert.Equal(names.Select(Function(n) Path.Combine(_dir, n)).ToArray(), dlg.FileNames)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TopSpaceShiftsTheFileNameBoxEachTimeTheDialogShows()
+        Answers("a.txt", "a.txt")
+        Using dlg As New OpenFileDialogEx()
+            dlg.InitialDirectory = _dir
+            Dim shifts As New List(Of Integer)
+            AddHandler dlg.InitFileDialog,
+                Sub(s, e)
+                    Dim box As Rectangle = e.GetControlRect(FileDialogControl.CboFile)
+                    Dim label As Rectangle = e.GetControlRect(FileDialogControl.LblFile)
+                    e.SetDialogSpace(DialogSpace.Top, 40)
+                    shifts.Add(e.GetControlRect(FileDialogControl.CboFile).Y - box.Y)
+                    shifts.Add(e.GetControlRect(FileDialogControl.LblFile).Y - label.Y)
+                End Sub
+            Assert.Equal(DialogResult.OK, dlg.ShowDialog())
+            Assert.Equal(DialogResult.OK, dlg.ShowDialog())
+            Assert.Equal({40, 40, 40, 40}, shifts.ToArray())
         End Using
     End Sub
 

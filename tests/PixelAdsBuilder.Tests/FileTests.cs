@@ -17,6 +17,10 @@ namespace PixelAdsBuilder.Tests
 			using (FMain f = UI.Main())
 			{
 				PixelGrid grid = UI.Field<PixelGrid>(f, "pixgrid");
+				// A group of empty squares first, so group and image ids differ.
+				UI.ClickSquare(grid, 5, 5);
+				UI.ClickSquare(grid, 6, 5, Keys.Control);
+				grid.GroupAllSelected();
 				UI.ClickSquare(grid, 1, 1);
 				UI.ClickSquare(grid, 2, 2, Keys.Shift);
 				string saved = Path.Combine(UI.Dir, "shop.xpix");
@@ -30,7 +34,7 @@ namespace PixelAdsBuilder.Tests
 
 				UI.Answer(() => UI.Call(f, "DoNew"), DialogResult.OK);
 				Assert.Equal(-1, grid.GetSquare(1, 1).GroupID);
-				UI.Call(f, "DoOpen");
+				Assert.Empty(UI.Answer(() => UI.Call(f, "DoOpen"), DialogResult.OK));
 				Assert.True(grid.GetSquare(2, 2).HaveImage);
 				Assert.Equal(saved, grid.FullFileName);
 

@@ -119,6 +119,8 @@ namespace PixelAdsBuilder.Tests
 				Assert.False(grid.GetSquare(2, 2).HaveImage);
 				Assert.Equal("Redo Insert Image", redo.Text);
 				Assert.False(undo.Enabled);
+				Assert.True(redo.Enabled);
+				Assert.Equal(new[] { false, true }, new[] { grid.CanUndo(), grid.CanRedo() });
 				UI.Call(f, "DoRedo");
 				Assert.True(grid.GetSquare(3, 3).HaveImage);
 
@@ -161,6 +163,9 @@ namespace PixelAdsBuilder.Tests
 				UI.Field<TextBox>(f, "txtBIFileName").Text = picture;
 				UI.Field<CheckBox>(f, "chbBITransColor").Checked = true;
 				UI.Field<ComboBox>(f, "cboBIPosition").SelectedIndex = 5;
+				// A 0 typed into the opacity box reads as its minimum, 1, on the slider too.
+				UI.Field<XPNumericUpDown>(f, "nudBIOpacity").Controls.OfType<TextBox>().Single().Text = "0";
+				Assert.Equal(1, UI.Field<TrackBar>(f, "tbBIOpacity").Value);
 				UI.Field<XPNumericUpDown>(f, "nudBIOpacity").Value = 70;
 				var seen = UI.Answer(() => UI.Click(f, "btnBISetTransColor_Click"), d =>
 				{

@@ -29,7 +29,8 @@ namespace PixelAdsBuilder.Tests
 		{
 			string exe = typeof(FMain).Assembly.Location;
 			string cfg = Path.ChangeExtension(exe, ".xcfg");
-			File.Delete(cfg);
+			// A config cut off after its declaration starts afresh.
+			File.WriteAllText(cfg, "<?xml version=\"1.0\" encoding=\"UTF-8\"?>\n");
 			AppDomain domain = AppDomain.CreateDomain("program", null, AppDomain.CurrentDomain.BaseDirectory, null, false);
 			try
 			{
