@@ -99,9 +99,9 @@ Public MustInherit Class CommonDialogEx
     End Function
 
     Protected Sub DialogWndProc(ByVal sender As Object, ByRef m As Windows.Forms.Message)
-        ' &H5 is WindowMessage.WM_SIZE. These messages arrive on the dialog window itself, not on
-        ' the hook window seen in HookProc.
-        If m.Msg = &H214 Or m.Msg = &H5 Then
+        ' These messages arrive on the dialog window itself, not on the hook window seen in
+        ' HookProc.
+        If m.Msg = &H214 Or m.Msg = Win32Native.WindowMessage.WM_SIZE Then
             SetLocationAndSizeProperties()
             DialogSizeChanged()
         End If

@@ -47,7 +47,7 @@ Public MustInherit Class FileDialogEx
     Private _hBtnHelp As IntPtr = IntPtr.Zero
     Private _hToolbar As IntPtr = IntPtr.Zero
     Private _hPlacesbar As IntPtr = IntPtr.Zero
-    ' True until SetSpaceTop or SetSpaceLeft has moved a child with ID 1148 in this enumeration.
+    ' True until SetSpaceTop or SetSpaceLeft has moved a child with ID_CBOFILE in this enumeration.
     Private _isfirst As Boolean
 
     Public Sub New()
@@ -94,17 +94,17 @@ Public MustInherit Class FileDialogEx
     ''' </summary>
     Private Sub GetDefaultControlsPointers()
         Dim parenthwnd As IntPtr = Me.Handle
-        _hChkReadOnly = Win32Native.GetDlgItem(parenthwnd, 1040)
-        _hCboFilter = Win32Native.GetDlgItem(parenthwnd, 1136)
-        _hLblFilter = Win32Native.GetDlgItem(parenthwnd, 1089)
-        _hCboDrivesAndFolders = Win32Native.GetDlgItem(parenthwnd, 1137)
-        _hLblDrivesAndFolders = Win32Native.GetDlgItem(parenthwnd, 1091)
-        _hCboFile = Win32Native.GetDlgItem(parenthwnd, 1148)
-        _hLblFile = Win32Native.GetDlgItem(parenthwnd, 1090)
-        _hLsvContent = Win32Native.GetDlgItem(parenthwnd, 1120)
-        _hBtnOk = Win32Native.GetDlgItem(parenthwnd, 1)
-        _hBtnCancel = Win32Native.GetDlgItem(parenthwnd, 2)
-        _hBtnHelp = Win32Native.GetDlgItem(parenthwnd, 1038)
+        _hChkReadOnly = Win32Native.GetDlgItem(parenthwnd, Win32Native.FileDlgItem.ID_CHKREADONLY)
+        _hCboFilter = Win32Native.GetDlgItem(parenthwnd, Win32Native.FileDlgItem.ID_CBOFILTER)
+        _hLblFilter = Win32Native.GetDlgItem(parenthwnd, Win32Native.FileDlgItem.ID_LBLFILTER)
+        _hCboDrivesAndFolders = Win32Native.GetDlgItem(parenthwnd, Win32Native.FileDlgItem.ID_CBODRIVESANDFOLDERS)
+        _hLblDrivesAndFolders = Win32Native.GetDlgItem(parenthwnd, Win32Native.FileDlgItem.ID_LBLDRIVESANDFOLDERS)
+        _hCboFile = Win32Native.GetDlgItem(parenthwnd, Win32Native.FileDlgItem.ID_CBOFILE)
+        _hLblFile = Win32Native.GetDlgItem(parenthwnd, Win32Native.FileDlgItem.ID_LBLFILE)
+        _hLsvContent = Win32Native.GetDlgItem(parenthwnd, Win32Native.FileDlgItem.ID_LISTBOX)
+        _hBtnOk = Win32Native.GetDlgItem(parenthwnd, Win32Native.FileDlgItem.ID_BTNOK)
+        _hBtnCancel = Win32Native.GetDlgItem(parenthwnd, Win32Native.FileDlgItem.ID_BTNCANCEL)
+        _hBtnHelp = Win32Native.GetDlgItem(parenthwnd, Win32Native.FileDlgItem.ID_BTNHELP)
 
         'Get the other Handles
         Win32Native.EnumChildWindows(parenthwnd, _
@@ -122,10 +122,10 @@ Public MustInherit Class FileDialogEx
                 'Wenn Toolbar auslesen
                 Dim id As Integer = Win32Native.GetDlgCtrlID(hWnd)
                 Select Case id
-                    Case 1088
+                    Case Win32Native.FileDlgItem.ID_TOOLBAR
                         'Toolbar
                         _hToolbar = hWnd
-                    Case 1184
+                    Case Win32Native.FileDlgItem.ID_PLACESBAR
                         'Placesbar
                         _hPlacesbar = hWnd
                 End Select
@@ -185,11 +185,11 @@ Public MustInherit Class FileDialogEx
 
     Private Function SetSpaceTop(ByVal hWnd As IntPtr, ByVal lParam As Integer) As Boolean
         Dim rc As Rectangle = Win32Helper.GetControlRect(Me.Handle, hWnd)
-        ' _isfirst is set again before each enumeration. So of the children with ID 1148 only
+        ' _isfirst is set again before each enumeration. So of the children with ID_CBOFILE only
         ' the first one each enumeration reaches is shifted, while every other child is shifted
         ' on each call.
 
-        If Win32Native.GetDlgCtrlID(hWnd) <> 1148 Then
+        If Win32Native.GetDlgCtrlID(hWnd) <> Win32Native.FileDlgItem.ID_CBOFILE Then
             Win32Native.MoveWindow(hWnd, rc.X, rc.Y + lParam, rc.Width, rc.Height, True)
         Else
             If _isfirst Then
@@ -203,10 +203,10 @@ Public MustInherit Class FileDialogEx
 
     Private Function SetSpaceLeft(ByVal hWnd As IntPtr, ByVal lParam As Integer) As Boolean
         Dim rc As Rectangle = Win32Helper.GetControlRect(Me.Handle, hWnd)
-        ' Same rule as SetSpaceTop, applied horizontally: of the children with ID 1148 only the
+        ' Same rule as SetSpaceTop, applied horizontally: of the children with ID_CBOFILE only the
         ' first one each enumeration reaches moves right.
 
-        If Win32Native.GetDlgCtrlID(hWnd) <> 1148 Then
+        If Win32Native.GetDlgCtrlID(hWnd) <> Win32Native.FileDlgItem.ID_CBOFILE Then
             Win32Native.MoveWindow(hWnd, rc.X + lParam, rc.Y, rc.Width, rc.Height, True)
         Else
             If _isfirst Then
@@ -275,14 +275,14 @@ Public MustInherit Class FileDialogEx
     End Function
 
     ''' <summary>
-    ''' The buffer starts as MAX_PATH NUL characters, and the same size is passed with message
-    ''' 1126. The reply is read back as MAX_PATH bytes with trailing NULs trimmed, and the block
-    ''' is freed before returning.
+    ''' The buffer starts as MAX_PATH NUL characters, and the same size is passed with
+    ''' CDM_GETFOLDERPATH. The reply is read back as MAX_PATH bytes with trailing NULs trimmed,
+    ''' and the block is freed before returning.
     ''' </summary>
     Private Function GetSelectedFolderPath() As String
         Dim buffer() As Byte
         Dim memaddress As IntPtr = Marshal.StringToHGlobalAnsi(StringHelper.FillChars(ASCII_NULL, MAX_PATH))
-        Win32Native.SendMessage(Me.Handle, 1126, MAX_PATH, memaddress)
+        Win32Native.SendMessage(Me.Handle, Win32Native.CommDlgMessage.CDM_GETFOLDERPATH, MAX_PATH, memaddress)
         ReDim buffer(MAX_PATH - 1)
         Marshal.Copy(memaddress, buffer, 0, MAX_PATH)
         Dim folderpath As String = AnsiEncoding.GetString(buffer).TrimEnd(StringHelper.ToChr(ASCII_NULL))
@@ -413,17 +413,17 @@ Public MustInherit Class FileDialogEx
         Select Case ofn.hdr.code
             ' Handles are collected here, before any handler runs, and then the dialog is
             ' centered on its owner.
-            Case -601 'CDN_INITDONE
+            Case Win32Native.CommDlgNotification.CDN_INITDONE
                 InitDone()
                 Win32Helper.CenterOwner(Me.Owner, Me.Handle)
-            Case -602 'CDN_SELCHANGE
+            Case Win32Native.CommDlgNotification.CDN_SELCHANGE
                 'Gibt den Selektierten Dateinamen zurück, aber löscht alle bisherigen.
                 Dim folderpath As String = GetSelectedFolderPath()
                 ' The folder must end in the path separator before AddPrefix puts it in front of
                 ' each name.
                 If Not folderpath.EndsWith(IO.Path.DirectorySeparatorChar) Then folderpath &= IO.Path.DirectorySeparatorChar
                 Dim sbfiles As New StringBuilder(MAX_FILES_BUFFER_SIZE)
-                Win32Native.GetDlgItemText(Me.Handle, 1148, sbfiles, MAX_FILES_BUFFER_SIZE)
+                Win32Native.GetDlgItemText(Me.Handle, Win32Native.FileDlgItem.ID_CBOFILE, sbfiles, MAX_FILES_BUFFER_SIZE)
                 ' With several names the text reads "a.txt" "b.txt". Stripping the outer
                 ' quotes and turning each quote-space-quote into a pipe lets one Split
                 ' separate them into a.txt and b.txt.
@@ -439,10 +439,10 @@ Public MustInherit Class FileDialogEx
                 If filepath <> folderpath Then
                     RaiseEvent FilesSelected(Me, New SelectedFilesEventArgs(filepath, filenames))
                 End If
-            Case -603 'CDN_FOLDERCHANGE
+            Case Win32Native.CommDlgNotification.CDN_FOLDERCHANGE
                 ' The list handle is read again on every folder change. Later LsvContent
                 ' requests use this handle instead of the one taken at init.
-                _hLsvContent = Win32Native.GetDlgItem(Me.Handle, 1121)
+                _hLsvContent = Win32Native.GetDlgItem(Me.Handle, Win32Native.FileDlgItem.ID_LSVCONTENT)
                 Dim folderpath As String = GetSelectedFolderPath()
                 RaiseEvent FolderChanged(Me, New FolderChangedEventArgs(folderpath))
         End Select
