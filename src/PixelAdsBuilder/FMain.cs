@@ -2431,17 +2431,15 @@ namespace PixelAdsBuilder
 		private void toolFile_ButtonClick(object sender, System.Windows.Forms.ToolBarButtonClickEventArgs e)
 		{
 			#region
-			// string.IsInterned returns the interned instance, or null for a tag that is not a
-			// literal. A null matches no case, so unknown tags do nothing.
-			switch (string.IsInterned(TBButtonID(e.Button)))
+			switch (TBButtonID(e.Button))
 			{
-				case ("new"):
+				case "new":
 					DoNew();
 					break;
-				case ("open"):
+				case "open":
 					DoOpen();
 					break;
-				case ("save"):
+				case "save":
 					DoSave();
 					break;
 			}
@@ -2452,12 +2450,12 @@ namespace PixelAdsBuilder
 		private void toolUndoRedo_ButtonClick(object sender, System.Windows.Forms.ToolBarButtonClickEventArgs e)
 		{
 			#region
-			switch (string.IsInterned(TBButtonID(e.Button)))
+			switch (TBButtonID(e.Button))
 			{
-				case ("undo"):
+				case "undo":
 					DoUndo();
 					break;
-				case ("redo"):
+				case "redo":
 					DoRedo();
 					break;
 			}
@@ -2467,9 +2465,9 @@ namespace PixelAdsBuilder
 		private void toolDelete_ButtonClick(object sender, System.Windows.Forms.ToolBarButtonClickEventArgs e)
 		{
 			#region
-			switch (string.IsInterned(TBButtonID(e.Button)))
+			switch (TBButtonID(e.Button))
 			{
-				case ("delete"):
+				case "delete":
 					break;
 			}
 			#endregion
@@ -2478,12 +2476,12 @@ namespace PixelAdsBuilder
 		private void toolGroup_ButtonClick(object sender, System.Windows.Forms.ToolBarButtonClickEventArgs e)
 		{
 			#region
-			switch (string.IsInterned(TBButtonID(e.Button)))
+			switch (TBButtonID(e.Button))
 			{
-				case ("insert"):
+				case "insert":
 					DoPictureInsert();
 					break;
-				case ("clear"):
+				case "clear":
 					DoClear();
 					break;
 			}
@@ -2493,12 +2491,12 @@ namespace PixelAdsBuilder
 		private void toolBuild_ButtonClick(object sender, System.Windows.Forms.ToolBarButtonClickEventArgs e)
 		{
 			#region
-			switch (string.IsInterned(TBButtonID(e.Button)))
+			switch (TBButtonID(e.Button))
 			{
-				case ("build"):
+				case "build":
 					DoBuild();
 					break;
-				case ("preview"):
+				case "preview":
 					this.pixgrid.ShowPreview(this);
 					break;
 			}
@@ -2507,9 +2505,9 @@ namespace PixelAdsBuilder
 		private void toolOutputFolder_ButtonClick(object sender, System.Windows.Forms.ToolBarButtonClickEventArgs e)
 		{
 			#region
-			switch (string.IsInterned(TBButtonID(e.Button)))
+			switch (TBButtonID(e.Button))
 			{
-				case ("outfolder"):
+				case "outfolder":
 					this.pixgrid.ExploreOutFolder();
 					break;
 			}
@@ -2520,9 +2518,9 @@ namespace PixelAdsBuilder
 		private void toolWire_ButtonClick(object sender, System.Windows.Forms.ToolBarButtonClickEventArgs e)
 		{
 			#region
-			switch (string.IsInterned(TBButtonID(e.Button)))
+			switch (TBButtonID(e.Button))
 			{
-				case ("wiremode"):
+				case "wiremode":
 					if (tbbWire.Pushed)
 					{
 						tbbWire.ToolTipText = "Wire Mode On";
@@ -2541,9 +2539,9 @@ namespace PixelAdsBuilder
 		private void toolOptions_ButtonClick(object sender, System.Windows.Forms.ToolBarButtonClickEventArgs e)
 		{
 			#region
-			switch (string.IsInterned(TBButtonID(e.Button)))
+			switch (TBButtonID(e.Button))
 			{
-				case ("options"):
+				case "options":
 					DoOptions();
 					break;
 			}
@@ -2552,9 +2550,9 @@ namespace PixelAdsBuilder
 		private void toolBar1_ButtonClick(object sender, System.Windows.Forms.ToolBarButtonClickEventArgs e)
 		{
 			#region
-			switch (string.IsInterned(TBButtonID(e.Button)))
+			switch (TBButtonID(e.Button))
 			{
-				case ("help"):
+				case "help":
 					ShowHelp();
 					break;
 			}
