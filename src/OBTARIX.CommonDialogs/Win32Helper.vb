@@ -132,10 +132,10 @@ Friend Class Win32Helper
 
         hDesktop = Nothing
         If dlgRect.X + dlgRect.Width > desktopRect.Width Then
-            dlgRect.X = CType(desktopRect.Width - dlgRect.Width, Integer)
+            dlgRect.X = desktopRect.Width - dlgRect.Width
         End If
         If dlgRect.Y + dlgRect.Height > desktopRect.Height Then
-            dlgRect.Y = CType(desktopRect.Height - dlgRect.Height, Integer)
+            dlgRect.Y = desktopRect.Height - dlgRect.Height
         End If
 
         Win32Native.MoveWindow(hWnd, dlgRect.X, dlgRect.Y, dlgRect.Width, dlgRect.Height, True)

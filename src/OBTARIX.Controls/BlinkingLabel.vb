@@ -22,7 +22,7 @@ Public Class BlinkingLabel
 
         InitializeComponent()
         ' Create a timer
-        m_Timer = New Timers.Timer(CDbl(m_BlinkInterval))
+        m_Timer = New Timers.Timer(m_BlinkInterval)
         ' The label is the SynchronizingObject, so Elapsed runs on the thread that owns its
         ' handle.
         m_Timer.SynchronizingObject = Me
@@ -89,7 +89,7 @@ Public Class BlinkingLabel
             ' Setting it while running restarts the count.
             m_BlinkInterval = Value
             ' Update the timer's Interval property
-            m_Timer.Interval = CDbl(m_BlinkInterval)
+            m_Timer.Interval = m_BlinkInterval
         End Set
     End Property
 

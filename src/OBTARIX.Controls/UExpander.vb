@@ -347,13 +347,7 @@ Public Class UExpander
             posTextY = _captionsize / 2 - (sizeF.Height / 2)
 
             'Dessiner le texte
-            Dim yep As Boolean
-            If _expanded = False Then
-                yep = False
-            Else
-                yep = True
-            End If
-            OnDrawGroupBox(tempG, New Rectangle(posArrowX + 2, 1, _captionsize - 3, _captionsize - 4), yep)
+            OnDrawGroupBox(tempG, New Rectangle(posArrowX + 2, 1, _captionsize - 3, _captionsize - 4), _expanded)
 
             Using br As New SolidBrush(_captionforecolor)
                 tempG.DrawString(_captiontext, _captionfont, br, posTextX, posTextY)

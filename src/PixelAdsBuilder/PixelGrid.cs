@@ -1713,7 +1713,7 @@ namespace PixelAdsBuilder
 
 		public BUType DoUndo()
 		{
-			OBDef objdef = (OBDef)_undo.GetLast();
+			OBDef objdef = _undo.GetLast();
 			// GetLast is taken to return the most recent snapshot. The BackupType check runs
 			// before the null test below, so that null test cannot guard this line.
 			if (objdef.BackupType == BUType.Squares) 
@@ -1763,7 +1763,7 @@ namespace PixelAdsBuilder
 
 		public BUType DoRedo()
 		{
-			OBDef objdef = (OBDef)_redo.GetLast();
+			OBDef objdef = _redo.GetLast();
 			if (objdef.BackupType == BUType.Squares) 
 			{
 				// special is true here so that pushing onto undo during a redo does not clear the
@@ -2085,7 +2085,7 @@ namespace PixelAdsBuilder
 		{
 			get 
 			{
-				if (_filename == (string)UNDEF_FN)
+				if (_filename == UNDEF_FN)
 					return false;
 				else
 					return true;	
@@ -2228,7 +2228,7 @@ namespace PixelAdsBuilder
 		public void ShowPreview(IWin32Window owner)
 		{
 			FPreview ffp = new FPreview();
-			ffp.pb.Image = (Image)GenerateBMP();
+			ffp.pb.Image = GenerateBMP();
 			ffp.ShowDialog(owner);
 			ffp.Dispose();
 			ffp = null;
@@ -2256,7 +2256,7 @@ namespace PixelAdsBuilder
 		{ 
 			// Output goes into a _pab_output folder next to the project file, so the project must
 			// have a path first.
-			if (_filename == (string)UNDEF_FN) 
+			if (_filename == UNDEF_FN) 
 			{
 				MessageBox.Show("Project must be saved before it can be builded!", "Pixel Ads Builder", MessageBoxButtons.OK, MessageBoxIcon.Warning);
 				return;
@@ -2434,7 +2434,7 @@ namespace PixelAdsBuilder
 					btop.Attributes.Append(btopmn);
 					
 					XmlAttribute btopmf = doc.CreateAttribute("imagefilename");
-					btopmf.Value = (string)Path.GetFileName(rfn);
+					btopmf.Value = Path.GetFileName(rfn);
 					btop.Attributes.Append(btopmf);
 					
 
@@ -2457,7 +2457,7 @@ namespace PixelAdsBuilder
 						node.Attributes.Append(sqTitle);
 					}
 
-					string ttxml = (string)htmpath + originalname + "_map.xml";
+					string ttxml = htmpath + originalname + "_map.xml";
 					doc.Save(ttxml);
 					doc = null;
 				
