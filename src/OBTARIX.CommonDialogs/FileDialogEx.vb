@@ -25,8 +25,8 @@ Public MustInherit Class FileDialogEx
     'Lokale Kopien von Variablen und Objekten
     Private _ofn As Win32Native.OPENFILENAME
     Private _flags As Win32Native.FileDialogFlags
-    Private _fdinithendler As InitFileDialogEventArgs
-    Private _fdsizehendler As FileDialogSizeEventArgs
+    Private _fdinitargs As InitFileDialogEventArgs
+    Private _fdsizeargs As FileDialogSizeEventArgs
     Private _filename As String = String.Empty
     Private _filenames() As String
     Private _filter As String = String.Empty
@@ -61,18 +61,18 @@ Public MustInherit Class FileDialogEx
         _ofn.hInstance = Marshal.GetHINSTANCE(Me.GetType().Module) 'Get the instance from the current assembly for the restore the code after used the dialog
 
         'Eigenes Event Argument für InitFileDialogEvent
-        _fdinithendler = New InitFileDialogEventArgs         'Objekt erstellen
+        _fdinitargs = New InitFileDialogEventArgs         'Objekt erstellen
         ' These handlers route the event args' methods back to this dialog. The same args
         ' objects are reused for every InitFileDialog and FileDialogSizeChanged event.
-        AddHandler _fdinithendler.OnSetDialogSpace, AddressOf Me.FD_OnSetDialogSpace
-        AddHandler _fdinithendler.OnGetControlRect, AddressOf Me.FD_OnGetControlRect
-        AddHandler _fdinithendler.OnGetControlText, AddressOf Me.FD_OnGetControlText
-        AddHandler _fdinithendler.OnSetControlText, AddressOf Me.FD_OnSetControlText
-        AddHandler _fdinithendler.OnAddControl, AddressOf Me.FD_OnAddControl
+        AddHandler _fdinitargs.OnSetDialogSpace, AddressOf Me.FD_OnSetDialogSpace
+        AddHandler _fdinitargs.OnGetControlRect, AddressOf Me.FD_OnGetControlRect
+        AddHandler _fdinitargs.OnGetControlText, AddressOf Me.FD_OnGetControlText
+        AddHandler _fdinitargs.OnSetControlText, AddressOf Me.FD_OnSetControlText
+        AddHandler _fdinitargs.OnAddControl, AddressOf Me.FD_OnAddControl
 
         'Eigenes Event Argument für FileDialogSizeChanged
-        _fdsizehendler = New FileDialogSizeEventArgs
-        AddHandler _fdsizehendler.OnGetControlRect, AddressOf Me.FD_OnGetControlRect
+        _fdsizeargs = New FileDialogSizeEventArgs
+        AddHandler _fdsizeargs.OnGetControlRect, AddressOf Me.FD_OnGetControlRect
     End Sub
 
     ''' <summary>
@@ -85,7 +85,7 @@ Public MustInherit Class FileDialogEx
         GetDefaultControlsPointers()
 
         'Feuert das Ereignis
-        RaiseEvent InitFileDialog(Me, _fdinithendler)
+        RaiseEvent InitFileDialog(Me, _fdinitargs)
     End Sub
 
     ''' <summary>
@@ -454,7 +454,7 @@ Public MustInherit Class FileDialogEx
     End Sub
 
     Protected Overrides Sub DialogSizeChanged()
-        RaiseEvent FileDialogSizeChanged(Me, _fdsizehendler)
+        RaiseEvent FileDialogSizeChanged(Me, _fdsizeargs)
     End Sub
 
     Public Event FilesSelected As FilesSelectedEventHandler
