@@ -40,7 +40,7 @@ public class CDLGImportImage : OpenFileDialogEx
 	private void CDLGImportImage_InitFileDialog(object sender, InitFileDialogEventArgs e)
 	{
 		// Get possition
-		Rectangle rctFTypeBtn = e.GetControlRect(FileDialogControl.Toolbar);
+		Rectangle rctToolbar = e.GetControlRect(FileDialogControl.Toolbar);
 
 		// Init space for controls
 		e.SetDialogSpace(DialogSpace.Right, 180);
@@ -49,7 +49,7 @@ public class CDLGImportImage : OpenFileDialogEx
 		// reserved on the right.
 		_imginfo = new CDLGImageInfo();
 		_imginfo.Visible = true;
-		e.AddControl(_imginfo, rctFTypeBtn.X + rctFTypeBtn.Width + 8, rctFTypeBtn.Y - 5);
+		e.AddControl(_imginfo, rctToolbar.X + rctToolbar.Width + 8, rctToolbar.Y - 5);
 		// Setting Checked here raises CheckedChanged, which writes the same value back and saves
 		// the config file.
 		_imginfo.chbDisplay.Checked = _App.UserConfig.Get("IIDLG:display_preview_and_info", true);

@@ -20,21 +20,21 @@ public class CDLGOpen : OpenFileDialogEx
 		this.EnableSizing = true;
 		this.Filter = "Pixel Ads Project (*.xpix)|*.xpix";
 
-		this.InitFileDialog += new InitFileDialogEventHandler(this.CDLGImportImage_InitFileDialog);
-		this.FilesSelected += new FilesSelectedEventHandler(this.CDLGImportImage_FilesSelected);
+		this.InitFileDialog += new InitFileDialogEventHandler(this.CDLGOpen_InitFileDialog);
+		this.FilesSelected += new FilesSelectedEventHandler(this.CDLGOpen_FilesSelected);
 	}
 
-	private void CDLGImportImage_InitFileDialog(object sender, InitFileDialogEventArgs e)
+	private void CDLGOpen_InitFileDialog(object sender, InitFileDialogEventArgs e)
 	{
 		// Get possition
-		Rectangle rctFTypeBtn = e.GetControlRect(FileDialogControl.Toolbar);
+		Rectangle rctToolbar = e.GetControlRect(FileDialogControl.Toolbar);
 
 		// Init space for controls
 		e.SetDialogSpace(DialogSpace.Right, 180);
 		
 		_opninfo = new CDLGProjectInfo();
 		_opninfo.Visible = true;
-		e.AddControl(_opninfo, rctFTypeBtn.X + rctFTypeBtn.Width + 8, rctFTypeBtn.Y - 5);
+		e.AddControl(_opninfo, rctToolbar.X + rctToolbar.Width + 8, rctToolbar.Y - 5);
 		// Defaults to showing info when the key is not yet in the user config.
 		_opninfo.chbDisplay.Checked = _App.UserConfig.Get("OPDLG:display_info", true);
 		e.SetControlText(FileDialogControl.BtnOk, "&Open");
@@ -52,7 +52,7 @@ public class CDLGOpen : OpenFileDialogEx
 		return attr.Value;
 	}
 
-	private void CDLGImportImage_FilesSelected(object sender, SelectedFilesEventArgs e)
+	private void CDLGOpen_FilesSelected(object sender, SelectedFilesEventArgs e)
 	{
 		// Reset controls
 		_opninfo.lblCols.Text = "Columns: ";

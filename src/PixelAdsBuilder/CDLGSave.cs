@@ -19,10 +19,10 @@ public class CDLGSave : SaveFileDialogEx
 		this.EnableSizing = true;
 		this.Filter = "Pixel Ads Project (*.xpix)|*.xpix";
 
-		this.InitFileDialog += new InitFileDialogEventHandler(this.CDLGImportImage_InitFileDialog);
+		this.InitFileDialog += new InitFileDialogEventHandler(this.CDLGSave_InitFileDialog);
 	}
 
-	private void CDLGImportImage_InitFileDialog(object sender, InitFileDialogEventArgs e)
+	private void CDLGSave_InitFileDialog(object sender, InitFileDialogEventArgs e)
 	{
 		e.SetControlText(FileDialogControl.BtnOk, "&Save");
 		e.SetControlText(FileDialogControl.BtnCancel, "&Cancel");
