@@ -3281,9 +3281,9 @@ namespace PixelAdsBuilder
 			}
 		}
 
-		private void MRUClick(object sendeer, EventArgs e)
+		private void MRUClick(object sender, EventArgs e)
 		{
-			MenuItem mi = (MenuItem)sendeer;
+			MenuItem mi = (MenuItem)sender;
 			if (!CanClose())
 			{
 				return;

@@ -1382,12 +1382,12 @@ namespace PixelAdsBuilder
 				for (int i = 0; i < usedids.Count; i++) 
 				{
 					int usedid = (int)usedids[i];
-					AdvImage inf = _images[(int)imageids[i]];
+					AdvImage img = _images[(int)imageids[i]];
 					AdvInfo info = _info[usedid];
 					tw.WriteStartElement("group");
 					tw.WriteAttributeString("id", usedid.ToString());
 					tw.WriteAttributeString("name", info.GroupName);
-					tw.WriteAttributeString("imgfn", inf.ImageFileName);
+					tw.WriteAttributeString("imgfn", img.ImageFileName);
 					tw.WriteAttributeString("url", info.URL);
 					tw.WriteAttributeString("ttp", info.ToolTip);
 					tw.WriteEndElement();
@@ -1493,14 +1493,14 @@ namespace PixelAdsBuilder
 						
 					int stayid = int.Parse(GetAttribute(s, "id"));
 					
-					AdvImage inf = new AdvImage();
-					inf.ImageFileName = GetAttribute(s, "imgfn");
+					AdvImage img = new AdvImage();
+					img.ImageFileName = GetAttribute(s, "imgfn");
 					try 
 					{
 						// A missing or unreadable picture file still leaves the group in place
 						// with a null Image. The painting code then draws the placeholder bitmap
 						// for it.
-						inf.Image = new Bitmap(inf.ImageFileName);
+						img.Image = new Bitmap(img.ImageFileName);
 					} 
 					catch 
 					{
@@ -1514,26 +1514,26 @@ namespace PixelAdsBuilder
 					// Hashtable.Add throws on a duplicate key, so two groups with the same "id"
 					// abort the load.
 					usedids.Add(stayid, newgroupid);
-					_images[newimageid] = inf;
+					_images[newimageid] = img;
 					_info[newgroupid] = information;
 				}
 				
 				foreach (XmlNode n in xmlnode.SelectNodes("square")) 
 				{
 					
-					int m = int.Parse(GetAttribute(n, "col")) - 1;
-					int o = int.Parse(GetAttribute(n, "row")) - 1;
-					if (m == 8) 
+					int col = int.Parse(GetAttribute(n, "col")) - 1;
+					int row = int.Parse(GetAttribute(n, "row")) - 1;
+					if (col == 8) 
 					{
 						Console.WriteLine("");
 					}
-					int p = int.Parse(GetAttribute(n, "grid"));
+					int groupid = int.Parse(GetAttribute(n, "grid"));
 					AdvSquare sq = new AdvSquare();
 					// The saved "grid" value is the group id from the file, and usedids maps it to
 					// the id handed out during this load. A square whose group was not written
 					// under groups gives a null lookup, and the int cast then throws, which sends
 					// the whole load to the fallback grid.
-					sq.GroupID = (int)usedids[p];
+					sq.GroupID = (int)usedids[groupid];
 					// Open gives each group its own image slot, and both counters start at zero
 					// after CreateNew and move up together. So group id and image id come out
 					// equal here, and ImageID can reuse GroupID.
@@ -1544,7 +1544,7 @@ namespace PixelAdsBuilder
 					int y = int.Parse(GetAttribute(n, "pnty"));
 					
 					sq.ImagePoint =  new Point(x,y);
-					_squers[m, o] = sq;
+					_squers[col, row] = sq;
 				}
 				RecreatePB();
 				Invalidate();
@@ -1863,7 +1863,7 @@ namespace PixelAdsBuilder
 			int cnt = SelectedCount();
 			if (cnt < 1) return;
 			
-			bool senseless = false;
+			bool anygrouped = false;
 			for (int i = 0; i <= _squers.GetUpperBound(0); i++) 
 			{
 				for (int j = 0; j <= _squers.GetUpperBound(1); j++) 
@@ -1873,15 +1873,15 @@ namespace PixelAdsBuilder
 					// least one selected square belongs to a group.
 					if (cell.IsSelected & cell.GroupID > 0)
 					{
-						senseless = true;
+						anygrouped = true;
 						break;
 					}
 				}
-				if (senseless)
+				if (anygrouped)
 					break;
 			}
 
-			if (!senseless) 
+			if (!anygrouped) 
 				return;
 			
 			//save for undo
@@ -1991,8 +1991,8 @@ namespace PixelAdsBuilder
 			to--;
 			// from and to are 1-based and inclusive. For example, removing 2..3 from 5 columns
 			// leaves 3. skipped shifts the remaining columns left.
-			int ias = to-from+1;
-			_columns -= ias;
+			int removed = to-from+1;
+			_columns -= removed;
 			AdvSquare[,] newgrid = new AdvSquare[_columns, _rows];
 			int skipped = 0;
 			for(int col = 0; col <= _squers.GetUpperBound(0); col++)
@@ -2023,8 +2023,8 @@ namespace PixelAdsBuilder
 			if (_columns == 0 | _rows == 0) return;
 			from--;
 			to--;
-			int ias = to-from+1;
-			_rows -= ias;
+			int removed = to-from+1;
+			_rows -= removed;
 			AdvSquare[,] newgrid = new AdvSquare[_columns, _rows];
 			int skipped = 0;
 			for(int row = 0; row <= _squers.GetUpperBound(1); row++)
@@ -2234,12 +2234,12 @@ namespace PixelAdsBuilder
 			ffp = null;
 		}
 		
-		private ImageCodecInfo GetImageCodec(string mymetype)
+		private ImageCodecInfo GetImageCodec(string mimetype)
 		{
 			ImageCodecInfo[] codecs = ImageCodecInfo.GetImageEncoders();
 			foreach (ImageCodecInfo codec in codecs) 
 			{
-				if (codec.MimeType.ToLower() == mymetype.ToLower()) 
+				if (codec.MimeType.ToLower() == mimetype.ToLower()) 
 				{
 					return codec;
 				}
@@ -2668,24 +2668,24 @@ namespace PixelAdsBuilder
 				cy = 0;
 				for(int row = 0; row <= _squers.GetUpperBound(1); row++)
 				{
-					AdvSquare image = _squers[col, row];
-					if (image.HaveImage) 
+					AdvSquare cell = _squers[col, row];
+					if (cell.HaveImage) 
 					{
-						Bitmap src = _images[image.ImageID].Image;
+						Bitmap src = _images[cell.ImageID].Image;
 						if (src != null)
 						{
 							// Export always copies _pixelsinline source pixels per square at 1:1,
 							// no matter the screen zoom.
-							dc.DrawImage(_images[image.ImageID].Image,
+							dc.DrawImage(_images[cell.ImageID].Image,
 								new Rectangle(cx, cy, _pixelsinline, _pixelsinline),
-								new Rectangle(image.ImagePoint, new Size(_pixelsinline, _pixelsinline)),
+								new Rectangle(cell.ImagePoint, new Size(_pixelsinline, _pixelsinline)),
 								GraphicsUnit.Pixel);
 						}
 						else
 						{
 							dc.DrawImage(_bmpdontexist,
 								new Rectangle(cx, cy, _pixelsinline, _pixelsinline),
-								new Rectangle(image.ImagePoint, new Size(_pixelsinline, _pixelsinline)),
+								new Rectangle(cell.ImagePoint, new Size(_pixelsinline, _pixelsinline)),
 								GraphicsUnit.Pixel);
 						}
 					}
