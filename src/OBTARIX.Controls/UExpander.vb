@@ -376,21 +376,16 @@ Public Class UExpander
             m.RotateAt(degreeToRotate, New PointF(0, 0), MatrixOrder.Append)
             g.Transform = m
 
-            Dim x As Single
             Dim y As Single
 
             Select Case _captionposition
                 Case ECaptionPosition.Top
-                    x = 0
                     y = 0
                 Case ECaptionPosition.Bottom
-                    x = 0
                     y = Me.Height - _captionsize
                 Case ECaptionPosition.Left
-                    x = 0
                     y = -_captionsize + 1
                 Case ECaptionPosition.Right
-                    x = 0
                     y = -Me.Width
             End Select
 
