@@ -2211,7 +2211,10 @@ namespace PixelAdsBuilder
 			}
 			try
 			{
-				FTransChose f = new FTransChose(new Bitmap(txtBIFileName.Text));
+				// A 32-bit copy: Mono's PictureBox draws no picture read from a 24-bit file.
+				Bitmap loaded = new Bitmap(txtBIFileName.Text);
+				FTransChose f = new FTransChose(new Bitmap(loaded));
+				loaded.Dispose();
 				f.pbSel.BackColor = this.pbBITransColor.BackColor;
 				if (f.ShowDialog(this) == DialogResult.OK)
 				{

@@ -2614,7 +2614,11 @@ namespace PixelAdsBuilder
 					cm.Matrix33 = BIOpacity / 100f;
 					ImageAttributes att = new ImageAttributes();
 					att.SetColorMatrix(cm, ColorMatrixFlag.Default, ColorAdjustType.Bitmap);
-					Bitmap bi = new Bitmap(BIFileName);
+					// A 32-bit copy: Mono's MakeTransparent leaves a picture read from a 24-bit
+					// file opaque.
+					Bitmap loaded = new Bitmap(BIFileName);
+					Bitmap bi = new Bitmap(loaded);
+					loaded.Dispose();
 					if (BITransColorSet) bi.MakeTransparent(BiTransColor);
 					
 					// Position codes run 0 center, 1 top-left, 2 top-right, 3 bottom-left, 4

@@ -1,5 +1,6 @@
 using System;
 using System.Drawing;
+using System.Drawing.Imaging;
 using System.Linq;
 using System.Windows.Forms;
 using Xunit;
@@ -179,6 +180,24 @@ namespace PixelAdsBuilder.Tests
 				Assert.Equal(new[] { 70, 5 }, new[] { grid.BIOpacity, grid.BIPosition });
 				Assert.True(grid.BITransColorSet);
 				Assert.Equal(Color.FromArgb(127, 0, 128).ToArgb(), grid.BiTransColor.ToArgb());
+
+				// A 24-bit picture, as every JPEG is: the chosen colour lets the background colour through.
+				string flat = UI.Picture("back24.png", 40, 40, PixelFormat.Format24bppRgb);
+				using (Image read = Image.FromFile(flat))
+					Assert.Equal(PixelFormat.Format24bppRgb, read.PixelFormat);
+				UI.Field<TextBox>(f, "txtBIFileName").Text = flat;
+				UI.Field<ComboBox>(f, "cboBIPosition").SelectedIndex = 1;
+				UI.Answer(() => UI.Click(f, "btnBISetTransColor_Click"), d =>
+				{
+					UI.Call(d, "pb_MouseDown", d, new MouseEventArgs(MouseButtons.Left, 1, 35, 5, 0));
+					return DialogResult.OK;
+				});
+				UI.Click(f, "btnApplyBackImage_Click");
+				using (Bitmap built = (Bitmap)UI.Call(grid, "GenerateBMP"))
+				{
+					Assert.Equal(grid.BackColor.ToArgb(), built.GetPixel(35, 5).ToArgb());
+					Assert.NotEqual(grid.BackColor.ToArgb(), built.GetPixel(34, 5).ToArgb());
+				}
 
 				// A spacing typed into the box, as a user selects the 0 and types 2.
 				UI.Field<XPNumericUpDown>(f, "nudSpacesBetweenSquares").Controls.OfType<TextBox>().Single().Text = "2";

@@ -1,6 +1,7 @@
 using System;
 using System.Collections.Generic;
 using System.Drawing;
+using System.Drawing.Imaging;
 using System.IO;
 using System.Linq;
 using System.Reflection;
@@ -128,12 +129,12 @@ namespace PixelAdsBuilder.Tests
 		}
 
 		/// <summary>
-		/// A picture file of the given size, in colour bands.
+		/// A picture file of the given size, in colour bands; 32-bit ARGB unless another format is asked.
 		/// </summary>
-		public static string Picture(string name, int width, int height)
+		public static string Picture(string name, int width, int height, PixelFormat format = PixelFormat.Format32bppArgb)
 		{
 			string path = Path.Combine(Dir, name);
-			using (Bitmap bmp = new Bitmap(width, height))
+			using (Bitmap bmp = new Bitmap(width, height, format))
 			{
 				for (int x = 0; x < width; x++)
 					for (int y = 0; y < height; y++)
