@@ -2211,10 +2211,7 @@ namespace PixelAdsBuilder
 			}
 			try
 			{
-				// A 32-bit copy: Mono's PictureBox draws no picture read from a 24-bit file.
-				Bitmap loaded = new Bitmap(txtBIFileName.Text);
-				FTransChose f = new FTransChose(new Bitmap(loaded));
-				loaded.Dispose();
+				FTransChose f = new FTransChose(PixelGrid.LoadBackgroundImage(txtBIFileName.Text));
 				f.pbSel.BackColor = this.pbBITransColor.BackColor;
 				if (f.ShowDialog(this) == DialogResult.OK)
 				{

@@ -2587,6 +2587,18 @@ namespace PixelAdsBuilder
 			return true;
 		}
 
+		/// <summary>
+		/// Reads the background picture as a 32-bit copy: under Mono, a picture read from a 24-bit
+		/// file is drawn by no PictureBox and left opaque by MakeTransparent.
+		/// </summary>
+		public static Bitmap LoadBackgroundImage(string filename)
+		{
+			Bitmap loaded = new Bitmap(filename);
+			Bitmap copy = new Bitmap(loaded);
+			loaded.Dispose();
+			return copy;
+		}
+
 		private Bitmap GenerateBMP()
 		{
 			//create bitmap
@@ -2614,11 +2626,7 @@ namespace PixelAdsBuilder
 					cm.Matrix33 = BIOpacity / 100f;
 					ImageAttributes att = new ImageAttributes();
 					att.SetColorMatrix(cm, ColorMatrixFlag.Default, ColorAdjustType.Bitmap);
-					// A 32-bit copy: Mono's MakeTransparent leaves a picture read from a 24-bit
-					// file opaque.
-					Bitmap loaded = new Bitmap(BIFileName);
-					Bitmap bi = new Bitmap(loaded);
-					loaded.Dispose();
+					Bitmap bi = LoadBackgroundImage(BIFileName);
 					if (BITransColorSet) bi.MakeTransparent(BiTransColor);
 					
 					// Position codes run 0 center, 1 top-left, 2 top-right, 3 bottom-left, 4
